@@ -18,7 +18,7 @@ Partial Public Class FPlay
 
     Private blnStart As Boolean           '是否开始播放
     Public Shared list4Click As Boolean
-    Private ggFlash As String
+    Private ggFlash As String = DirPath & "data\gg.swf"
 
     Private Const SPI_SETDESKWALLPAPER As Integer = 20
 

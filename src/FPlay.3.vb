@@ -5,7 +5,6 @@ Imports WMPLib.WMPPlayState
 Partial Public Class FPlay
     Inherits System.Windows.Forms.Form
 
-    Private Const SPI_SETDESKWALLPAPER As Int32 = 20
 
     Private Sub WebBrowser1_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles WebBrowser1.DocumentCompleted
         ' DocumentCompleted also fires for each frame, so only the event for the top-level

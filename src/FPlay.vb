@@ -24,6 +24,8 @@ Partial Public Class FPlay
     Friend WithEvents mnuBdSeek As System.Windows.Forms.ToolStripMenuItem
 
     Public Shared jbjx As Short = 0
+    Friend Shared list4LB As String
+    Private Shared _Itself As FPlay
 
     Public Shared ReadOnly Property Itself() As FPlay
         Get
@@ -34,7 +36,7 @@ Partial Public Class FPlay
         End Get
     End Property
 
-    Private Sub FPlay_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FPlay_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' This turns off the exception WinForms raises when a control is touched from a thread
         ' other than the one that created it, such as the GetUpInfo thread started in Shown.
         Control.CheckForIllegalCrossThreadCalls = False
@@ -157,7 +159,7 @@ Partial Public Class FPlay
 
     End Sub
 
-    Private Sub FPlay_Shown(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FPlay_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         Dim blnOK As Boolean = GetImgForWallpaper(arrWallPaper)
 
         If netLinkPing Then
@@ -277,7 +279,7 @@ Partial Public Class FPlay
     ''' <summary>
     ''' End stops the whole process at once, so no other form's closing code runs after this.
     ''' </summary>
-    Friend Sub FPlay_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Friend Sub FPlay_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Try
             FShow.Itself.BackgroundWorker2.Dispose()
         Catch ex As Exception

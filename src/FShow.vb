@@ -256,7 +256,7 @@ Public Class FShow
                     curMusic.music_download = True
                     ' The last four characters of link are taken as the extension, for example
                     ' ".mp3".
-                    Dim pathMp3 As String = DirPath & "work\" & curMusic.name & "\" & curMusic.name & Right(curMusic.link, 4)
+                    Dim pathMp3 As String = DirPath & "work\" & curMusic.name & "\" & curMusic.name & Microsoft.VisualBasic.Right(curMusic.link, 4)
                     If Not IO.File.Exists(pathMp3) Then
                         ' Needs ListL11 to have a selected item; SelectedIndex is read directly.
                         Select Case CStr(FPlay.Itself.ListL11.Items(FPlay.Itself.ListL11.SelectedIndex))
