@@ -233,7 +233,7 @@ Partial Public Class FPlay
         Dim allDs As DriveInfo() = DriveInfo.GetDrives
         ' This keeps the drive root with its backslash, e.g. "D:\", which is the form
         ' DriveInfo.Name uses.
-        Dim mySel_Disk As String = Mid(DirPath, 1, InStr(DirPath, "\"))
+        Dim mySel_Disk As String = Path.GetPathRoot(DirPath)
         Dim totalBytes As Long
         For i As Integer = 0 To UBound(allDs)
             If allDs(i).Name = mySel_Disk Then
