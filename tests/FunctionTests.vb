@@ -1,0 +1,102 @@
+Public Class FunctionTests
+    Private Const Key As String = "33251577"
+
+    ' A fresh program folder with data\ (and data\config.xml) in it.
+    Private Shared Function NewDir() As String
+        Dim d As String = Path.Combine(Path.GetTempPath(), "amv" & Guid.NewGuid().ToString("N")) & "\"
+        Directory.CreateDirectory(d & "data")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "config.xml"), d & "data\config.xml")
+        Sub_Main.DirPath = d
+        Return d
+    End Function
+
+    Private Shared ReadOnly Catalogue As String = String.Join(vbCrLf, {
+        "[music]", "MName" & vbTab & "MInfor" & vbTab & "MType",
+        "月亮代表我的心-邓丽君" & vbTab & "经典老歌" & vbTab & "流行歌曲,恋情男女",
+        "Rock 'n' Roll-Band" & vbTab & "英文" & vbTab & "欧美",
+        "", "[artor]", "MArtor" & vbTab & "MInfor" & vbTab & "MType",
+        "邓丽君" & vbTab & "台湾歌手" & vbTab & "华语歌手", "O'Neil" & vbTab & "歌手" & vbTab & "欧美歌手"})
+
+    <Fact>
+    Public Sub Config_ModifyThenRead()
+        Dim cfg As String = NewDir() & "data\config.xml"
+        Assert.Equal("True", ReadXml(cfg, "视窗置前", "title"))
+        Assert.True(ModifyXml(cfg, "视窗置前", "title", "False"))
+        Assert.Equal("False", ReadXml(cfg, "视窗置前", "title"))
+        Assert.Equal("", ReadXml(cfg, "没有", "title"))
+        Assert.False(ModifyXml(cfg, "没有", "title", "True"))
+        Assert.Equal("", ReadXml(cfg & ".none", "视窗置前", "title"))
+    End Sub
+
+    <Fact>
+    Public Sub FindTimePoint_LyricLines()
+        Dim ts() As Single = {1.0F, 5.0F, 9.5F}
+        Assert.Equal(-1, FindTimePoint(0.5F, ts, -1))
+        Assert.Equal(0, FindTimePoint(1.0F, ts, -1))
+        Assert.Equal(1, FindTimePoint(6.0F, ts, 0))
+        Assert.Equal(1, FindTimePoint(6.0F, ts, 2)) ' position moved back
+        Assert.Equal(2, FindTimePoint(20.0F, ts, 1))
+        Assert.Equal(-1, FindTimePoint(0.5F, ts, 2))
+    End Sub
+
+    <Fact>
+    Public Sub Catalogue_EncryptedArchive_UnpacksThroughFileJmJys()
+        Dim d As String = NewDir()
+        Directory.CreateDirectory(d & "pack")
+        File.WriteAllText(d & "pack\musi.mdb", Catalogue)
+        Assert.True(ClsZip.ZipDir(d & "pack", d & "data\musime.rar"))
+        Assert.True(JmjmFile(d & "data\musime.rar", Key, "in"))
+        Assert.NotEqual(File.ReadAllBytes(d & "data\musime.rar"), File.ReadAllBytes(d & "data\musi.rar"))
+        File.Delete(d & "data\musime.rar")
+        Assert.True(ModSub.FileJmJys(d & "data\musi.mdb"))
+        Assert.Equal(Catalogue, File.ReadAllText(d & "data\musi.mdb"))
+        Assert.True(DataSeek(d & "data\musi.mdb", "music", "select MName,MInfor from music"))
+        Assert.Equal(2, MdbTable.Rows.Count)
+        ' a .zlp unpacks into a folder that does not exist yet
+        Assert.True(ClsZip.UnZipFile(d & "data\musime.rar", d & "work\song"))
+        Assert.True(File.Exists(d & "work\song\musi.mdb"))
+    End Sub
+
+    <Fact>
+    Public Sub JmjmFile_WrongKeyOrName_Fails()
+        Dim d As String = NewDir()
+        File.WriteAllText(d & "data\abcme.rar", "catalogue")
+        Assert.True(JmjmFile(d & "data\abcme.rar", Key, "in"))
+        Assert.False(JmjmFile(d & "data\abc.rar", "12345678", "out"))
+        Assert.False(JmjmFile(d & "data\abc.rar", Key, "in"))
+        Assert.False(ClsZip.UnZipFile(d & "data\none.rar", d & "x"))
+    End Sub
+
+    <Fact>
+    Public Sub DataSeek_CallerQueries()
+        Dim mdb As String = NewDir() & "data\musi.mdb"
+        File.WriteAllText(mdb, Catalogue)
+        Assert.True(DataSeek(mdb, "music", "select MName,MInfor from music where (instr(MType,'恋情男') > 0 )"))
+        Assert.Equal("经典老歌", MdbTable.Rows(0)(1))
+        Assert.True(DataSeek(mdb, "music", "select MName,MInfor from music where (instr(1,LCase(MName),LCase('ROCK ''N'''),0) <> 0 )"))
+        Assert.Equal("Rock 'n' Roll-Band", MdbTable.Rows(0)(0))
+        Assert.True(DataSeek(mdb, "artor", "select MArtor,MInfor from artor where (MType='华语歌手')"))
+        Assert.Equal("邓丽君", MdbTable.Rows(0)(0))
+        Assert.True(DataSeek(mdb, "artor", "select MArtor,MInfor from artor where (MArtor='O''Neil')"))
+        Assert.Equal(1, MdbTable.Rows.Count)
+        Assert.False(DataSeek(mdb, "artor", "select MArtor,MInfor from artor where (MArtor='张三')"))
+        Assert.False(DataSeek(mdb & ".none", "music", "select MName,MInfor from music"))
+    End Sub
+
+    <Fact>
+    Public Sub Hz2Py_Initials()
+        Assert.Equal("ZGADY", String.Concat(Hz2Py("中"), Hz2Py("国"), Hz2Py("爱"), Hz2Py("邓"), Hz2Py("月")))
+        Assert.Equal("M", Hz2Py("m"))
+        Assert.True(GetWordType("月亮") AndAlso Not GetWordType("Moon"))
+    End Sub
+
+    <Fact>
+    Public Sub LrcTags_CountAndPositions()
+        Dim s As String = "[00:01.00][00:05.00]你好"
+        Assert.Equal(2, CountSonString(s, "["))
+        Assert.Equal(11, SonIndexMonth(s, "[", 2))
+        Assert.Equal("00:05.00", Mid(s, SonIndexMonth(s, "[", 2) + 1, SonIndexMonth(s, "]", 2) - SonIndexMonth(s, "[", 2) - 1))
+        Assert.Equal(0, SonIndexMonth(s, "[", 3))
+        Assert.Equal(6.0F, GetSum("213"))
+    End Sub
+End Class
