@@ -1760,6 +1760,7 @@ Public Class FShow
                                 partName = "lover"
                                 GetHeartArr(blnPartStart, w0, h0)
                             ElseIf LrcSTR.IndexOf(New String(arrStar)) >= 0 OrElse InStr(curMusic.name, "star") > 0 Then
+                                partName = "fire"
                                 GetFireArr(blnPartStart, w0, h0)
                             End If
                         End If
