@@ -133,7 +133,7 @@ Partial Module ModFunction
                     Case "图片步长" : BaiduTpStep = Val(v)
                 End Select
             Next
-            FPlay.Itself.Text = "旭日MV " & BBH.ToString & " - " & SJKH
+            FPlay.Itself.BeginInvoke(New MethodInvoker(Sub() FPlay.Itself.Text = "旭日MV " & BBH.ToString & " - " & SJKH))
         Catch ex As Exception
         End Try
         Try

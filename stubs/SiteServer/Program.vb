@@ -143,7 +143,7 @@ Module Program
             Path.GetFileNameWithoutExtension(f).IndexOf(word, StringComparison.OrdinalIgnoreCase) >= 0).OrderBy(Function(f) f).Skip(start).Take(PageSize).ToList()
         Dim sb As New StringBuilder("<html><head><meta http-equiv=""Content-Type"" content=""text/html; charset=gb2312""><title>" &
             HttpUtility.HtmlEncode(word) & " - 搜索结果</title></head><body>" & vbCrLf)
-        If hits.Count = 0 Then sb.AppendLine("<p>没有找到与“" & HttpUtility.HtmlEncode(word) & "”相关的结果。</p>")
+        If hits.Count = 0 Then sb.AppendLine("<p>没有找到与 <b>" & HttpUtility.HtmlEncode(word) & "</b> 相关的结果。</p>")
         For k As Integer = 0 To hits.Count - 1
             Dim name As String = Path.GetFileNameWithoutExtension(hits(k)), url As String = Site & dir & "/" & Path.GetFileName(hits(k)).Replace(" ", "%20")
             Dim singer As String = If(singers.ContainsKey(name), singers(name), "未知")
