@@ -48,7 +48,7 @@ Partial Public Class FPlay
             Dim wallpic As String =
                 DirPath & "work\" & curMusic.name & "\" & (musicImgJs - 1).ToString & ".jpg"
             If File.Exists(wallpic) Then
-                Dim bm As New Bitmap(wallpic)
+                Dim bm As New Bitmap(wallpic.Replace("\", "/"))
                 ' The slide is saved as BMP over the existing wallpaper file, so the registry
                 ' value does not need to change.
                 bm.Save(wallpath, System.Drawing.Imaging.ImageFormat.Bmp)

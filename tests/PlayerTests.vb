@@ -1,0 +1,102 @@
+Imports System.Diagnostics
+Imports Microsoft.Win32
+Imports WMPLib
+
+' The media player as FPlay wires it (FPlay.5 MPlayer_PlayStateChange), the wallpaper job and the
+' Windows DLL entries (dllmap in App.config).
+Public Class PlayerTests
+    Private Shared Sub NewProgramDir()
+        Dim d As String = Path.Combine(Path.GetTempPath(), "amv" & Guid.NewGuid().ToString("N")) & "\"
+        Directory.CreateDirectory(d.Replace("\", "/") & "data")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "config.xml"), d.Replace("\", "/") & "data/config.xml")
+        Sub_Main.DirPath = d
+    End Sub
+
+    ' A silent 8 kHz 8-bit mono WAV of the given length.
+    Private Shared Sub WriteWav(ByVal file As String, ByVal seconds As Double)
+        Dim n As Integer = CInt(8000 * seconds)
+        Using w As New BinaryWriter(IO.File.Create(file.Replace("\", "/")))
+            w.Write("RIFF".ToCharArray()) : w.Write(36 + n) : w.Write("WAVEfmt ".ToCharArray())
+            w.Write(16) : w.Write(CShort(1)) : w.Write(CShort(1)) : w.Write(8000) : w.Write(8000)
+            w.Write(CShort(1)) : w.Write(CShort(8)) : w.Write("data".ToCharArray()) : w.Write(n)
+            w.Write(Enumerable.Repeat(CByte(128), n).ToArray())
+        End Using
+    End Sub
+
+    ' Sets the URL as the program does and records playState after each handler call, until `last`.
+    Private Shared Function PlayStates(ByVal url As String, ByVal last As WMPPlayState) As List(Of WMPPlayState)
+        Dim seen As New List(Of WMPPlayState)
+        Dim mp As AxWMPLib.AxWindowsMediaPlayer = FPlay.Itself.MPlayer
+        Dim rec As AxWMPLib._WMPOCXEvents_PlayStateChangeEventHandler = Sub(s, e) seen.Add(playState)
+        AddHandler mp.PlayStateChange, rec
+        Try
+            curMusic.link = url
+            mp.URL = url
+            mp.Ctlcontrols.play()
+            Dim sw As Stopwatch = Stopwatch.StartNew()
+            Do Until seen.Contains(last) OrElse sw.Elapsed.TotalSeconds > 15
+                Application.DoEvents() : Threading.Thread.Sleep(10)
+            Loop
+            Application.DoEvents()
+        Finally
+            RemoveHandler mp.PlayStateChange, rec
+        End Try
+        Return seen
+    End Function
+
+    <Fact>
+    Public Sub Song_PlaysToItsEnd_AsTheHandlerSeesIt()
+        NewProgramDir()
+        curMusic.name = "song" : curMusic.gsname = Nothing
+        Directory.CreateDirectory((DirPath & "work\song").Replace("\", "/"))
+        Dim wav As String = DirPath & "work\song\song.wav"
+        WriteWav(wav, 1.2)
+        Dim seen = PlayStates(wav, WMPPlayState.wmppsMediaEnded)
+        Assert.Equal({WMPPlayState.wmppsTransitioning, WMPPlayState.wmppsPlaying, WMPPlayState.wmppsMediaEnded,
+                      WMPPlayState.wmppsReady}, seen.ToArray())
+        ' The handler took the length and size from the media when playing started.
+        Assert.InRange(curMusic.yysc, 1.15, 1.25)
+        Assert.Contains("歌曲大小：9.644KB - 歌曲长度: 00:01", FShow.Itself.Text)
+        Assert.Equal("wav", FPlay.Itself.MPlayer.currentMedia.getItemInfo("FileType"))
+        Assert.Equal(0.0, FPlay.Itself.MPlayer.Ctlcontrols.currentPosition)
+    End Sub
+
+    <Fact>
+    Public Sub MissingFile_GoesToReady_WithoutPlaying()
+        NewProgramDir()
+        curMusic.name = "gone"
+        Dim seen = PlayStates(DirPath & "work\gone\gone.mp3", WMPPlayState.wmppsReady)
+        Assert.Equal({WMPPlayState.wmppsTransitioning, WMPPlayState.wmppsReady}, seen.ToArray())
+        Assert.Equal(0.0, FPlay.Itself.MPlayer.currentMedia.duration)
+    End Sub
+
+    ' Job 20: the current picture is written over the desktop wallpaper file named in the registry.
+    <Fact>
+    Public Sub Wallpaper_IsWrittenOverTheDesktopFile()
+        NewProgramDir()
+        curMusic.name = "song" : musicImgJs = 2
+        Directory.CreateDirectory((DirPath & "work\song").Replace("\", "/"))
+        Using b As New Bitmap(40, 30)
+            b.Save((DirPath & "work\song\1.jpg").Replace("\", "/"), Imaging.ImageFormat.Jpeg)
+        End Using
+        Dim f As FPlay = FPlay.Itself ' its player stand-in provides the desktop's Wallpaper value
+        Dim wall As String = CStr(Registry.CurrentUser.OpenSubKey("Control Panel\Desktop").GetValue("Wallpaper"))
+        If File.Exists(wall) Then File.Delete(wall)
+        f.mnuBjZm.Enabled = True
+        f.mnuBjZm.PerformClick()
+        Using b As New Bitmap(New MemoryStream(File.ReadAllBytes(wall)))
+            Assert.Equal(New Size(40, 30), b.Size)
+        End Using
+        Assert.Equal("BM", Text.Encoding.ASCII.GetString(File.ReadAllBytes(wall), 0, 2))
+    End Sub
+
+    ' The Windows DLL entries the program declares return under Mono (dllmap in the .config).
+    <Fact>
+    Public Sub WindowsEntries_Return()
+        Assert.Equal(IntPtr.Zero, ModFunction.LoadCursorFromFile(DirPath & "picture\gb0.ani"))
+        Assert.NotEqual(0, ModFunction.SystemParametersInfo(20, 0, "x.bmp", 3))
+        ModExtToEXE.regMyExeFile("AutoMV.exe", "zlp_file.ico", "zlpt", True)
+        ModExtToEXE.regMyExeFile("AutoMV.exe", "zlp_file.ico", "zlpt", False)
+        ModFunction.SetProcessWorkingSetSize()
+    End Sub
+End Class
