@@ -1,0 +1,210 @@
+Imports System.Threading
+Imports System.Drawing.Imaging
+
+Public Class ControlTests
+    Private Const Links As String = "作者主页,软件推荐,软件帮助,-------,百度搜索,谷歌搜索,新浪网站,腾讯网站,凤凰网站,淘宝网站,优酷网站,-------,一听音乐,九天音乐,虾米音乐,-------,雄狮战歌,终极虎啸"
+
+    ' A fresh program folder; FPlay with 本地音乐 chosen, as at start.
+    Private Shared Function NewDir() As String
+        Dim d As String = Path.Combine(Path.GetTempPath(), "amv" & Guid.NewGuid().ToString("N")) & "\"
+        For Each s As String In {"data", "favorite", "music", "work", "picture\tempImg"}
+            Directory.CreateDirectory(d & s)
+        Next
+        Sub_Main.DirPath = d
+        Return d
+    End Function
+
+    Private Shared Function Player() As FPlay
+        Dim f As FPlay = FPlay.Itself
+        If f.ListL11.Items.Count = 0 Then
+            FPlay.list4LB = Links
+            f.ListL11.Items.Add("本地音乐")
+            f.ListL11.SelectedIndex = 0
+        End If
+        Return f
+    End Function
+
+    Private Shared Sub WaitFor(ByVal ok As Func(Of Boolean))
+        Dim t0 As Date = Now
+        While Not ok() AndAlso (Now - t0).TotalSeconds < 10
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+    End Sub
+
+    Private Shared Sub SavePic(ByVal file As String, ByVal c As Color, ByVal fmt As ImageFormat)
+        Using b As New Bitmap(40, 30), g As Graphics = Graphics.FromImage(b), fs As New FileStream(file, FileMode.Create)
+            g.Clear(c)
+            b.Save(fs, fmt)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GetScjWj_ListsFavouriteZlps()
+        Dim d As String = NewDir()
+        Dim f As FPlay = Player()
+        File.WriteAllText(d & "favorite\a.zlp", "x")
+        File.WriteAllText(d & "favorite\b.ZLP", "x")
+        File.WriteAllText(d & "favorite\c.txt", "x")
+        GetScjWj()
+        Assert.Equal({d & "favorite\a.zlp", d & "favorite\b.ZLP"}, arrAllMusic.OrderBy(Function(s) s).ToArray())
+        Assert.Equal(2, {f.DataGridView1.Rows(0).Cells(1).Value, f.DataGridView1.Rows(0).Cells(3).Value}.Intersect({"a.zlp", "b.ZLP"}).Count())
+    End Sub
+
+    <Fact>
+    Public Sub ErrShow_FromWorkerThread_ShowsNoticeOnFPlay()
+        Dim f As FPlay = Player()
+        Dim h As IntPtr = f.Handle
+        Dim t As New Thread(Sub() ErrShow("收藏夹中还没有音乐！"))
+        t.Start()
+        t.Join()
+        WaitFor(Function() f.Controls("labMsg") IsNot Nothing)
+        Assert.Equal("收藏夹中还没有音乐！", f.Controls("labMsg").Text)
+    End Sub
+
+    <Fact>
+    Public Sub SeekEnd_RestoresListsMenusAndProgress()
+        NewDir()
+        Dim f As FPlay = Player()
+        curMusic.name = "歌"
+        netLinkPing = True
+        f.ListL11.Enabled = False : f.ListL31.Enabled = False : f.DataGridView1.Enabled = False
+        f.mnuMusic.Enabled = False : f.ProgressBar1.Value = 50 : f.mnuCancel.Text = "中止"
+        SeekEnd(True, False)
+        netLinkPing = False
+        Assert.True(f.ListL11.Enabled AndAlso f.ListL31.Enabled AndAlso f.DataGridView1.Enabled AndAlso f.mnuMusic.Enabled)
+        Assert.Equal(0, f.ProgressBar1.Value)
+        Assert.Equal("搜索", f.mnuCancel.Text)
+        Assert.True(f.mnuCancel.Enabled)
+        SeekEnd(False, True)
+        Assert.False(f.mnuCancel.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub MnuLbkg_CollapsesAndExpandsFPlay()
+        Dim f As FPlay = Player()
+        SH = 700
+        f.mnuLbkg.PerformClick()
+        Assert.Equal("zk", f.mnuLbkg.Text)
+        Assert.Equal(f.MenuStrip1.Height + f.MPlayer.Height, f.ClientSize.Height)
+        f.mnuLbkg.PerformClick()
+        Assert.Equal("sl", f.mnuLbkg.Text)
+        Assert.Equal(670, f.Height)
+    End Sub
+
+    <Fact>
+    Public Sub GetGsLb_FillsSingersAfterAnySinger_AtMost15()
+        Dim f As FPlay = Player()
+        GetGsLb("山歌-甲,乙、丙|一首老歌")
+        Assert.Equal({"任意歌手", "甲", "乙", "丙"}, f.ListBox4.Items.Cast(Of String)().ToArray())
+        GetGsLb("合唱-" & String.Join(",", Enumerable.Range(1, 20).Select(Function(i) "歌手" & i)))
+        Assert.Equal(15, f.ListBox4.Items.Count)
+        GetGsLb("C:\音乐\老歌-丁.mp3")
+        Assert.Equal({"任意歌手", "丁"}, f.ListBox4.Items.Cast(Of String)().ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub EditGcCtl_OnAndOff()
+        Dim f As FPlay = Player()
+        f.mnuGbbjpj.Enabled = False
+        EditGcCtl(True)
+        Assert.False(f.ListL11.Enabled)
+        Assert.True(f.mnuGbgcpj.Enabled)
+        f.DataGridView2.ReadOnly = False
+        f.DataGridView2.Columns.Add("c0", "时序")
+        f.DataGridView2.Rows.Add()
+        EditGcCtl(False)
+        Assert.Equal(0, f.DataGridView2.ColumnCount)
+        Assert.True(f.DataGridView2.ReadOnly)
+        Assert.True(f.ListL11.Enabled)
+        Assert.False(f.mnuGbgcpj.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub YpCheck_LocalSheetOrNone()
+        Dim d As String = NewDir()
+        Dim f As FPlay = Player()
+        netLinkPing = False
+        curMusic.name = "山歌"
+        Assert.True(CreatMusicDirectory(curMusic.name))
+        Assert.False(CreatMusicDirectory(" "))
+        YpCheck()
+        Assert.Null(FPlay.ypcd)
+        Assert.False(f.mnuCkyp.Enabled)
+        SavePic(d & "work\山歌\山歌.jpg", Color.White, ImageFormat.Jpeg)
+        YpCheck()
+        Assert.Equal("本地J", FPlay.ypcd)
+        Assert.True(f.mnuCkyp.Enabled)
+        Assert.True(FShow.Itself.LabYp.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub PlayFmFlash_PlaysInMyFS_SkipsMissingFile()
+        Dim d As String = NewDir()
+        File.WriteAllBytes(d & "data\gg.swf", {70, 87, 83})
+        PlayFmFlash(d & "data\gg.swf")
+        PlayFmFlash(d & "data\none.swf")
+        Dim fs = CType(FShow.Itself.Controls("myFS"), AxShockwaveFlashObjects.AxShockwaveFlash)
+        Assert.Equal(d & "data\gg.swf", fs.Movie)
+        Assert.True(fs.Playing)
+    End Sub
+
+    <Fact>
+    Public Sub ImgBrows_ReplacesChosenBackgroundPicture()
+        Dim d As String = NewDir()
+        Dim f As FPlay = Player()
+        curMusic.name = "歌"
+        Directory.CreateDirectory(d & "work\歌")
+        Dim dest As String = d & "work\歌\1.jpg"
+        SavePic(dest, Color.White, ImageFormat.Jpeg)
+        SavePic(d & "new.png", Color.Red, ImageFormat.Png)
+        ImgWritToGrid({New Bitmap(100, 80)}, {dest})
+        f.DataGridView2.CurrentCell = f.DataGridView2.Rows(0).Cells(0)
+        Dim w As New ImgBrows With {.Text = "本机图片选择"}
+        w.LoadPicture(d & "new.png")
+        w.tolTh.PerformClick()
+        Assert.False(w.tolTh.Enabled)
+        Dim c As Color = GetImgForArray(dest).GetPixel(20, 15)
+        Assert.True(c.R > 200 AndAlso c.G < 60)
+        EditGcCtl(False)
+    End Sub
+
+    <Fact>
+    Public Sub ImgBrows_SearchedLyricsReplaceSongLrc()
+        Dim d As String = NewDir()
+        Dim site As String = Path.Combine(Path.GetTempPath(), "amvsite" & Guid.NewGuid().ToString("N")) & "/"
+        Directory.CreateDirectory(site & "lrc")
+        File.WriteAllText(site & "lrc/song.txt", "[00:01.00]new line" & vbCrLf & "[00:05.00]second line" & vbCrLf)
+        Dim net As String = MYNET
+        MYNET = "file://" & site
+        curMusic.name = "song"
+        Directory.CreateDirectory(d & "work\song")
+        Dim lrc As String = d & "work\song\song.lrc"
+        File.WriteAllText(lrc, "[00:01.00]old line" & vbCrLf)
+        Dim w As New ImgBrows With {.Text = "搜索网络歌词"}
+        Dim h As IntPtr = w.Handle
+        w.tolOpen.PerformClick()
+        WaitFor(Function() w.tolTh.Enabled)
+        MYNET = net
+        Assert.Contains("old line", File.ReadAllText(lrc))
+        Assert.Contains("second line", w.TextBox1.Text)
+        w.tolTh.PerformClick()
+        Assert.Contains("new line", File.ReadAllText(lrc))
+        Assert.Equal("new line", arrlrcGc(0))
+    End Sub
+
+    <Fact>
+    Public Sub ListBox4_LinkOpensItsPage()
+        Dim bin As String = Path.Combine(Path.GetTempPath(), "amvbin" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(bin)
+        Dim log As String = Path.Combine(bin, "url.txt")
+        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > '" & log & "'" & vbLf)
+        Process.Start(New ProcessStartInfo("chmod", "+x " & Path.Combine(bin, "xdg-open")) With {.UseShellExecute = False}).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Dim f As FPlay = Player()
+        ReGetList4Lb()
+        f.ListBox4.SelectedIndex = f.ListBox4.Items.IndexOf("百度搜索")
+        WaitFor(Function() File.Exists(log) AndAlso File.ReadAllText(log) <> "")
+        Assert.Equal("http://www.baidu.com/", File.ReadAllText(log).Trim())
+    End Sub
+End Class
