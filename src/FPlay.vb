@@ -62,7 +62,7 @@ Partial Public Class FPlay
                 val = ReadXml(cmdXml, "文件关联", "title")
                 ' The file type is registered only while the flag is not yet True; writing "True"
                 ' afterwards makes later starts skip the registration.
-                If Not val Then
+                If Not CBool(val) Then
                     Dim sEXE As String = DirPath & "AutoMV.exe"
                     Dim sICO As String = DirPath & "picture\zlp_file.ico"
                     If File.Exists(sEXE) And File.Exists(sICO) Then

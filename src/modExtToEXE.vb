@@ -44,7 +44,7 @@ End Sub
                     str = Dir(s, vbNormal)
                 ElseIf LCase(Microsoft.VisualBasic.Right(sBuf(i), 4)) = ".exe" Then
                     ' Keeps the trailing backslash, e.g. "C:\App\Player.exe" gives "C:\App\".
-                    exeDir = Mid(sBuf(i), 1, sBuf(i).LastIndexOf("\") + 1)
+                    exeDir = Mid(sBuf(i), 1, sBuf(i).LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
                 End If
             Next i
         End If
