@@ -1064,11 +1064,6 @@ L0:
         LinkCol1.Name = "Link1"
         LinkCol2.Name = "Link2"
 
-        LinkCol1.LinkBehavior = LinkBehavior.HoverUnderline
-        LinkCol1.TrackVisitedState = True
-        LinkCol2.LinkBehavior = LinkBehavior.HoverUnderline
-        LinkCol2.TrackVisitedState = True
-
         CheckCol1.Width = 18
         CheckCol2.Width = 18
 
@@ -1084,6 +1079,10 @@ L0:
             FPlay.Itself.DataGridView1.Columns.Insert(1, LinkCol1)
             FPlay.Itself.DataGridView1.Columns.Insert(2, CheckCol2)
             FPlay.Itself.DataGridView1.Columns.Insert(3, LinkCol2)
+            LinkCol1.LinkBehavior = LinkBehavior.HoverUnderline
+            LinkCol1.TrackVisitedState = True
+            LinkCol2.LinkBehavior = LinkBehavior.HoverUnderline
+            LinkCol2.TrackVisitedState = True
 
         ElseIf strL11DATA = "音乐搜索" Then
 
