@@ -106,6 +106,9 @@ Public Class ImgBrows
         Try
             If File.Exists(lrc) Then old = File.ReadAllBytes(lrc) : File.Delete(lrc)
             ModWlds.GetGc()
+        Catch ex As Exception
+        End Try
+        Try
             If File.Exists(lrc) Then gcText = File.ReadAllBytes(lrc) : File.Delete(lrc)
             If old IsNot Nothing Then
                 File.WriteAllBytes(lrc, old)

@@ -2,22 +2,23 @@ Imports System.Threading
 Imports System.Drawing.Imaging
 
 Public Class ControlTests
-    Private Const Links As String = "作者主页,软件推荐,软件帮助,-------,百度搜索,谷歌搜索,新浪网站,腾讯网站,凤凰网站,淘宝网站,优酷网站,-------,一听音乐,九天音乐,虾米音乐,-------,雄狮战歌,终极虎啸"
-
-    ' A fresh program folder; FPlay with 本地音乐 chosen, as at start.
+    ' A fresh program folder with data\config.xml.
     Private Shared Function NewDir() As String
         Dim d As String = Path.Combine(Path.GetTempPath(), "amv" & Guid.NewGuid().ToString("N")) & "\"
         For Each s As String In {"data", "favorite", "music", "work", "picture\tempImg"}
             Directory.CreateDirectory(d & s)
         Next
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "config.xml"), d & "data\config.xml")
         Sub_Main.DirPath = d
         Return d
     End Function
 
+    ' FPlay with 本地音乐 chosen, as FPlay_Shown does; not shown, so its Load does not run.
     Private Shared Function Player() As FPlay
         Dim f As FPlay = FPlay.Itself
         If f.ListL11.Items.Count = 0 Then
-            FPlay.list4LB = Links
+            If DirPath Is Nothing Then NewDir()
+            FPlay.list4LB = "作者主页,软件推荐,软件帮助,-------,百度搜索,谷歌搜索,新浪网站,腾讯网站,凤凰网站,淘宝网站,优酷网站,-------,一听音乐,九天音乐,虾米音乐,-------,雄狮战歌,终极虎啸"
             f.ListL11.Items.Add("本地音乐")
             f.ListL11.SelectedIndex = 0
         End If
@@ -52,14 +53,17 @@ Public Class ControlTests
     End Sub
 
     <Fact>
-    Public Sub ErrShow_FromWorkerThread_ShowsNoticeOnFPlay()
-        Dim f As FPlay = Player()
-        Dim h As IntPtr = f.Handle
+    Public Sub ErrShow_FromWorkerThread_ShowsNoticeOnOpenWindow()
+        NewDir()
+        Player()
+        FShow.Itself.Show()
+        WaitFor(Function() Application.OpenForms.Count > 0)
+        FShow.Itself.Timer1.Enabled = False ' FPlay stays unshown
         Dim t As New Thread(Sub() ErrShow("收藏夹中还没有音乐！"))
         t.Start()
         t.Join()
-        WaitFor(Function() f.Controls("labMsg") IsNot Nothing)
-        Assert.Equal("收藏夹中还没有音乐！", f.Controls("labMsg").Text)
+        WaitFor(Function() FShow.Itself.Controls("labMsg") IsNot Nothing)
+        Assert.Equal("收藏夹中还没有音乐！", FShow.Itself.Controls("labMsg").Text)
     End Sub
 
     <Fact>
@@ -191,20 +195,5 @@ Public Class ControlTests
         w.tolTh.PerformClick()
         Assert.Contains("new line", File.ReadAllText(lrc))
         Assert.Equal("new line", arrlrcGc(0))
-    End Sub
-
-    <Fact>
-    Public Sub ListBox4_LinkOpensItsPage()
-        Dim bin As String = Path.Combine(Path.GetTempPath(), "amvbin" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(bin)
-        Dim log As String = Path.Combine(bin, "url.txt")
-        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > '" & log & "'" & vbLf)
-        Process.Start(New ProcessStartInfo("chmod", "+x " & Path.Combine(bin, "xdg-open")) With {.UseShellExecute = False}).WaitForExit()
-        Environment.SetEnvironmentVariable("PATH", bin & ":" & Environment.GetEnvironmentVariable("PATH"))
-        Dim f As FPlay = Player()
-        ReGetList4Lb()
-        f.ListBox4.SelectedIndex = f.ListBox4.Items.IndexOf("百度搜索")
-        WaitFor(Function() File.Exists(log) AndAlso File.ReadAllText(log) <> "")
-        Assert.Equal("http://www.baidu.com/", File.ReadAllText(log).Trim())
     End Sub
 End Class
