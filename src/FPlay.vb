@@ -62,7 +62,7 @@ Partial Public Class FPlay
                 val = ReadXml(cmdXml, "文件关联", "title")
                 ' The file type is registered only while the flag is not yet True; writing "True"
                 ' afterwards makes later starts skip the registration.
-                If Not val Then
+                If Not CBool(val) Then
                     Dim sEXE As String = DirPath & "AutoMV.exe"
                     Dim sICO As String = DirPath & "picture\zlp_file.ico"
                     If File.Exists(sEXE) And File.Exists(sICO) Then
@@ -233,7 +233,7 @@ Partial Public Class FPlay
         Dim allDs As DriveInfo() = DriveInfo.GetDrives
         ' This keeps the drive root with its backslash, e.g. "D:\", which is the form
         ' DriveInfo.Name uses.
-        Dim mySel_Disk As String = Mid(DirPath, 1, InStr(DirPath, "\"))
+        Dim mySel_Disk As String = Path.GetPathRoot(DirPath)
         Dim totalBytes As Long
         For i As Integer = 0 To UBound(allDs)
             If allDs(i).Name = mySel_Disk Then
