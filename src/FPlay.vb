@@ -168,12 +168,8 @@ Partial Public Class FPlay
             Itself.DataGridView1.Height = Itself.Panel3.Height - Itself.WebBrowser2.Height
         End If
 
-        ListL11.Height = (1 + ListL11.Items.Count) * 20
         ListL21.Height = 4
         ListL31.Height = 4
-
-        ListBox4.Height = Panel2.Height - ListL11.Height + 5
-        ListBox4.Top = ListL11.Top + ListL11.Height
         '==================================================
         Dim arrListL11() As String = {"本地音乐", "音乐搜索", "歌手", "纯音乐", "流行歌曲", "分类歌曲", "全部音乐"}
         If Not netLinkPing Then
@@ -183,6 +179,10 @@ Partial Public Class FPlay
             ListBox4.Enabled = False
         End If
         ListL11.Items.AddRange(arrListL11)
+        ' Sized for its items once they are in: a list lower than one row cannot select (Mono).
+        ListL11.Height = (1 + ListL11.Items.Count) * 20
+        ListBox4.Height = Panel2.Height - ListL11.Height + 5
+        ListBox4.Top = ListL11.Top + ListL11.Height
         Dim sIndex As Short = Array.IndexOf(arrListL11, "本地音乐")
         ListL11.SelectedIndex = sIndex
         '==================================================

@@ -1,30 +1,42 @@
-Imports System.Threading
+Imports Microsoft.Win32
 
 Public Class StartTests
-    Private Shared Function NewProgramDir() As String
-        Dim d As String = Path.Combine(Path.GetTempPath(), "amv" & Guid.NewGuid().ToString("N")) & "\"
-        Directory.CreateDirectory(d & "data") : Directory.CreateDirectory(d & "picture") : Directory.CreateDirectory(d & "work")
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "config.xml"), d & "data\config.xml")
-        Return d
+    ' FPlay's Load and Shown run once per window, so each test starts a new one, as at start.
+    Private Shared Function StartForms() As FPlay
+        SW = Screen.PrimaryScreen.WorkingArea.Width : SH = Screen.PrimaryScreen.WorkingArea.Height
+        FPlay.Itself.Dispose()
+        FShow.Itself.Show()
+        FPlay.Itself.Show()
+        WaitFor(Function() FPlay.Itself.ListL11.Items.Count > 0)
+        Return FPlay.Itself
     End Function
 
-    Private Shared Sub Pump(ByVal ms As Integer)
-        Dim t As DateTime = DateTime.Now.AddMilliseconds(ms)
-        Do While DateTime.Now < t
-            Application.DoEvents() : Thread.Sleep(10)
-        Loop
+    <Fact>
+    Public Sub Start_Offline_ShowsFShowThenFPlayWithLocalMusicOnly()
+        NewProgramDir()
+        netLinkPing = False
+        Dim f As FPlay = StartForms()
+        Assert.True(FShow.Itself.Visible)
+        Assert.Equal(New Object() {"本地音乐"}, f.ListL11.Items.Cast(Of Object).ToArray())
+        Assert.Equal("本地音乐", f.ListL11.SelectedItem)
+        Assert.False(f.ListBox4.Enabled)
     End Sub
 
     <Fact>
-    Public Sub Start_ShowsFShowThenFPlayWithLocalMusicSelected()
-        DirPath = NewProgramDir()
+    Public Sub FPlayLoad_AppliesConfig_AndRegistersZlpTypeOnce()
+        Dim d As String = NewProgramDir()
         netLinkPing = False
-        SW = Screen.PrimaryScreen.WorkingArea.Width : SH = Screen.PrimaryScreen.WorkingArea.Height
-        FShow.Itself.Show()
-        FPlay.Itself.Show()
-        Pump(300)
-        Assert.Equal(New Object() {"本地音乐"}, FPlay.Itself.ListL11.Items.Cast(Of Object).ToArray())
-        Assert.Equal("本地音乐", FPlay.Itself.ListL11.SelectedItem)
+        ModifyXml(d & "data\config.xml", "视窗置前", "title", "False")
+        ModifyXml(d & "data\config.xml", "较大图片", "title", "True")
+        Dim f As FPlay = StartForms()
+        Assert.False(f.mnuSczq.Checked)
+        Assert.False(FShow.Itself.TopMost)
+        Assert.True(f.mnuJdtp.Checked)
+        Assert.Equal(300, ImgMaxSize)
+        Assert.Equal("True", ReadXml(d & "data\config.xml", "文件关联", "title"))
+        Assert.Equal("zlpfile", Registry.ClassesRoot.OpenSubKey(".zlp").GetValue(""))
+        ModifyXml(d & "data\config.xml", "视窗置前", "title", "True")
+        StartForms()
         Assert.True(FShow.Itself.TopMost)
     End Sub
 End Class

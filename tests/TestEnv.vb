@@ -9,6 +9,9 @@ Public Module TestEnv
             Directory.CreateDirectory(d & s)
         Next
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "config.xml"), d & "data\config.xml")
+        ' What FPlay_Load checks before it registers the .zlp type.
+        File.WriteAllText(d & "AutoMV.exe", "")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "picture", "zlp_file.ico"), d & "picture\zlp_file.ico")
         Sub_Main.DirPath = d
         Return d
     End Function
