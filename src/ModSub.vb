@@ -80,7 +80,7 @@ Module ModSub
                             MdbRow = MdbTable.Rows(tempCall)
                             arrGsJj(tempCall) = MdbRow(0)
                             GsLbArray(tempCall) = arrGsJj(tempCall)
-                            arrGsJj(tempCall) &= "|" & MdbRow(1)
+                            arrGsJj(tempCall) &= "-" & MdbRow(1)
                         Next tempCall
 
                         .ListL31.Items.Clear()

@@ -1048,6 +1048,7 @@ L0:
     '单击"音乐搜索","本地音乐"...时，会触发改动
     Friend Sub DrawSpaceGrid(ByVal shrLineNum As Short)
         FPlay.Itself.DataGridView1.Width = FPlay.Itself.Panel3.Width
+        FPlay.Itself.DataGridView1.CurrentCell = Nothing
         FPlay.Itself.DataGridView1.Columns.Clear()
 
         FPlay.Itself.DataGridView1.Rows.Clear()

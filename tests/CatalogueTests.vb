@@ -1,0 +1,150 @@
+Imports System.Reflection
+Imports WMPLib
+
+' The online catalogue (jobs 8-12, 25) on FPlay started online against the stand-in site.
+Public Class CatalogueTests
+    Implements IDisposable
+
+    ' Offline again, and the player window with its playing song gone, for other test classes.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        netLinkPing = False
+        FPlay.Itself.Dispose()
+    End Sub
+
+    ' FPlay shown online as at start; its GetUpInfo thread unpacks the catalogue (last row whole).
+    Private Shared Function Online() As FPlay
+        Dim mdb As String = NewProgramDir() & "data\musi.mdb"
+        netLinkPing = True
+        SW = Screen.PrimaryScreen.WorkingArea.Width : SH = Screen.PrimaryScreen.WorkingArea.Height
+        FPlay.Itself.Dispose()
+        FShow.Itself.Show()
+        FPlay.Itself.Show()
+        Assert.True(WaitFor(Function() DataSeek(mdb, "artor", "select MType from artor where (MArtor='Tom Miller')") AndAlso
+                                CStr(MdbTable.Rows(0)(0)) = "欧美歌手" AndAlso BaiduYyID <> Nothing, 30))
+        Return FPlay.Itself
+    End Function
+
+    Private Shared Sub Pick(ByVal l As ListBox, ParamArray ByVal items() As String)
+        For Each s As String In items
+            l.SelectedIndex = l.Items.IndexOf(s)
+        Next
+    End Sub
+
+    Private Shared Function Items(ByVal l As ListBox) As String()
+        Return l.Items.Cast(Of String).ToArray()
+    End Function
+
+    ' A click on a grid cell as the grid raises it.
+    Private Shared Sub ClickCell(ByVal g As DataGridView, ByVal r As Integer, ByVal c As Integer)
+        g.CurrentCell = g.Rows(r).Cells(c)
+        GetType(DataGridView).GetMethod("OnCellContentClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New DataGridViewCellEventArgs(c, r)})
+    End Sub
+
+    Private Shared Function Msg(ByVal f As FPlay) As String
+        Return f.Controls("labMsg")?.Text
+    End Function
+
+    ' Job 8: category rows, a click plays from the site, the singers, a singer searched again.
+    <Fact>
+    Public Sub Catalogue_ClickPlaysFromSite_SingerPickSeeksAgain()
+        Dim f As FPlay = Online()
+        Pick(f.ListL11, "流行歌曲") : Pick(f.ListL21, "华语流行") : Pick(f.ListL31, "中文金曲")
+        Assert.Equal("记录总数：2", Msg(f))
+        Assert.Equal({"春天的雨", "月光小路"}, {f.DataGridView1.Rows(0).Cells(1).Value, f.DataGridView1.Rows(0).Cells(3).Value})
+        ClickCell(f.DataGridView1, 0, 1)
+        Assert.Equal({"1", "B"}, Items(f.ListT1))
+        Assert.Equal({"任意歌手", "林晓雨"}, Items(f.ListBox4))
+        Assert.True(WaitFor(Function() playState = WMPPlayState.wmppsPlaying))
+        Assert.Equal(MYNET & "music/春天的雨.wma", f.MPlayer.URL)
+        curMusic.gsjj = Nothing
+        f.ListBox4.SelectedIndex = 1
+        Assert.Equal("林晓雨", curMusic.gsname)
+        Assert.StartsWith("华语女歌手", curMusic.gsjj) ' the artor row read after the search
+        Assert.Equal(MYNET & "music/春天的雨.wma", f.MPlayer.URL)
+    End Sub
+
+    ' Job 9: 歌手 → region lists its singers; a singer lists the songs naming them.
+    <Fact>
+    Public Sub Singers_RegionListsSingers_SingerListsSongs()
+        Dim f As FPlay = Online()
+        Pick(f.ListL11, "歌手") : Pick(f.ListL21, "华语歌手")
+        Assert.Equal({"林晓雨", "陈远航", "周一鸣"}, Items(f.ListL31))
+        Pick(f.ListL31, "陈远航")
+        Assert.Equal("记录总数：25", Msg(f))
+        Assert.All(arrCurMusic, Sub(s) Assert.Contains("陈远航", Split(s, "|")(0)))
+        Assert.Equal("月光小路", f.DataGridView1.Rows(0).Cells(1).Value)
+    End Sub
+
+    ' Job 10: a full name typed in the first row, the button row searches and plays it.
+    <Fact>
+    Public Sub MusicSearch_TypedNameFoundAndPlayed()
+        Dim f As FPlay = Online()
+        Pick(f.ListL11, "音乐搜索")
+        Dim g As DataGridView = f.DataGridView1
+        Assert.Equal("此处输入完整音乐名", g.Rows(0).Cells(0).Value)
+        g.EditingControl.Text = "月光小路"
+        ClickCell(g, 1, 0)
+        Assert.Equal({"1", "B"}, Items(f.ListT1))
+        Assert.Equal({"月光小路"}, arrCurMusic)
+        Assert.True(WaitFor(Function() f.MPlayer.URL = MYNET & "music/月光小路.wma"))
+    End Sub
+
+    ' Job 11: A–Z on a list of over 40 songs and on a region's singers.
+    <Fact>
+    Public Sub PinyinFilter_LongListAndSingers()
+        Dim f As FPlay = Online()
+        Pick(f.ListL11, "流行歌曲") : Pick(f.ListL21, "华语流行") : Pick(f.ListL31, "中文流行")
+        Assert.Equal(45, arrAllMusic.Length)
+        Pick(f.ListT2, "C")
+        Assert.Equal({"春天的雨", "彩虹桥", "窗外的风", "城市夜色"}, arrCurMusic.Select(Function(s) Split(s, "-")(0)))
+        Assert.Equal("彩虹桥", f.DataGridView1.Rows(0).Cells(3).Value)
+        Pick(f.ListT2, "*")
+        Assert.Equal(45, arrCurMusic.Length)
+        Pick(f.ListL11, "歌手") : Pick(f.ListL21, "华语歌手") : Pick(f.ListT2, "C")
+        Assert.Equal({"陈远航"}, Items(f.ListL31))
+    End Sub
+
+    ' Job 12 (online): while a song plays, it and the next ticked song are fetched into work\;
+    ' at the end the next one plays from there.
+    <Fact>
+    Public Sub PlayingOn_FetchesSongAndNextAhead()
+        Dim f As FPlay = Online()
+        Pick(f.ListL11, "流行歌曲") : Pick(f.ListL21, "华语流行") : Pick(f.ListL31, "中文金曲")
+        ClickCell(f.DataGridView1, 0, 1) ' 春天的雨, 20 s; then 月光小路
+        Assert.True(WaitFor(Function() File.Exists(DirPath & "work\月光小路.wma"), 40))
+        Assert.True(File.Exists(DirPath & "work\春天的雨\春天的雨.wma"))
+        Assert.True(WaitFor(Function() f.MPlayer.URL = DirPath & "work\月光小路.wma", 20))
+    End Sub
+
+    ' Job 25: 重启音乐画面, 百度, 中止 / 搜索.
+    <Fact>
+    Public Sub Commands_RestartPictures_Baidu_CancelOrSiteSearch()
+        Dim f As FPlay = Online()
+        playState = WMPPlayState.wmppsPaused
+        f.mnuIeyp.PerformClick()
+        Assert.Equal(WMPPlayState.wmppsPlaying, playState)
+        Assert.True(FShow.Itself.BackgroundWorker2.IsBusy)
+        curMusic.name = "月光小路"
+        f.mnuBdSeek.Enabled = True
+        f.mnuBdSeek.PerformClick()
+        Assert.True(FPlay.bdyyss)
+        Assert.Equal("百度音乐搜索", FWeb.Text)
+        Assert.True(FWeb.Visible)
+        FWeb.Close()
+        ' 中止 stops a running search
+        SeekRun = True : f.mnuCancel.Text = "中止" : f.mnuCancel.Enabled = True
+        f.mnuCancel.PerformClick()
+        Assert.False(SeekRun)
+        Assert.Equal("搜索", f.mnuCancel.Text)
+        Assert.False(f.mnuCancel.Enabled)
+        ' 搜索 plays the current song from the site, or says it is not there
+        curMusic.name = "樱花之歌" : f.mnuCancel.Enabled = True
+        f.mnuCancel.PerformClick()
+        Assert.Equal(MYNET & "music/樱花之歌.wma", f.MPlayer.URL)
+        Assert.Equal("中止", f.mnuCancel.Text)
+        curMusic.name = "没有这首歌" : f.mnuCancel.Text = "搜索"
+        f.mnuCancel.PerformClick()
+        Assert.Equal("音乐不存在或网络超时！", Msg(f))
+        Assert.Equal("搜索", f.mnuCancel.Text)
+    End Sub
+End Class
