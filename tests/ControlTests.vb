@@ -2,36 +2,17 @@ Imports System.Threading
 Imports System.Drawing.Imaging
 
 Public Class ControlTests
-    ' A fresh program folder with data\config.xml.
-    Private Shared Function NewDir() As String
-        Dim d As String = Path.Combine(Path.GetTempPath(), "amv" & Guid.NewGuid().ToString("N")) & "\"
-        For Each s As String In {"data", "favorite", "music", "work", "picture\tempImg"}
-            Directory.CreateDirectory(d & s)
-        Next
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "config.xml"), d & "data\config.xml")
-        Sub_Main.DirPath = d
-        Return d
-    End Function
-
     ' FPlay with 本地音乐 chosen, as FPlay_Shown does; not shown, so its Load does not run.
     Private Shared Function Player() As FPlay
         Dim f As FPlay = FPlay.Itself
         If f.ListL11.Items.Count = 0 Then
-            If DirPath Is Nothing Then NewDir()
+            If DirPath Is Nothing Then NewProgramDir()
             FPlay.list4LB = "作者主页,软件推荐,软件帮助,-------,百度搜索,谷歌搜索,新浪网站,腾讯网站,凤凰网站,淘宝网站,优酷网站,-------,一听音乐,九天音乐,虾米音乐,-------,雄狮战歌,终极虎啸"
             f.ListL11.Items.Add("本地音乐")
             f.ListL11.SelectedIndex = 0
         End If
         Return f
     End Function
-
-    Private Shared Sub WaitFor(ByVal ok As Func(Of Boolean))
-        Dim t0 As Date = Now
-        While Not ok() AndAlso (Now - t0).TotalSeconds < 10
-            Application.DoEvents()
-            Thread.Sleep(20)
-        End While
-    End Sub
 
     Private Shared Sub SavePic(ByVal file As String, ByVal c As Color, ByVal fmt As ImageFormat)
         Using b As New Bitmap(40, 30), g As Graphics = Graphics.FromImage(b), fs As New FileStream(file, FileMode.Create)
@@ -42,7 +23,7 @@ Public Class ControlTests
 
     <Fact>
     Public Sub GetScjWj_ListsFavouriteZlps()
-        Dim d As String = NewDir()
+        Dim d As String = NewProgramDir()
         Dim f As FPlay = Player()
         File.WriteAllText(d & "favorite\a.zlp", "x")
         File.WriteAllText(d & "favorite\b.ZLP", "x")
@@ -54,21 +35,21 @@ Public Class ControlTests
 
     <Fact>
     Public Sub ErrShow_FromWorkerThread_ShowsNoticeOnOpenWindow()
-        NewDir()
-        Using w As New FShow ' an open FShow of its own; FPlay is not open
+        NewProgramDir()
+        Using w As New FShow ' at least one open window; FPlay is taken first when open
             w.Show()
             w.Timer1.Enabled = False
             Dim t As New Thread(Sub() ErrShow("收藏夹中还没有音乐！"))
             t.Start()
             t.Join()
-            WaitFor(Function() w.Controls("labMsg") IsNot Nothing)
-            Assert.Equal("收藏夹中还没有音乐！", w.Controls("labMsg").Text)
+            Assert.True(WaitFor(Function() Application.OpenForms.Cast(Of Form).Any(
+                Function(o) o.Controls("labMsg") IsNot Nothing AndAlso o.Controls("labMsg").Text = "收藏夹中还没有音乐！")))
         End Using
     End Sub
 
     <Fact>
     Public Sub SeekEnd_RestoresListsMenusAndProgress()
-        NewDir()
+        NewProgramDir()
         Dim f As FPlay = Player()
         curMusic.name = "歌"
         netLinkPing = True
@@ -126,7 +107,7 @@ Public Class ControlTests
 
     <Fact>
     Public Sub YpCheck_LocalSheetOrNone()
-        Dim d As String = NewDir()
+        Dim d As String = NewProgramDir()
         Dim f As FPlay = Player()
         netLinkPing = False
         curMusic.name = "山歌"
@@ -144,7 +125,7 @@ Public Class ControlTests
 
     <Fact>
     Public Sub PlayFmFlash_PlaysInMyFS_SkipsMissingFile()
-        Dim d As String = NewDir()
+        Dim d As String = NewProgramDir()
         File.WriteAllBytes(d & "data\gg.swf", {70, 87, 83})
         PlayFmFlash(d & "data\gg.swf")
         PlayFmFlash(d & "data\none.swf")
@@ -155,7 +136,7 @@ Public Class ControlTests
 
     <Fact>
     Public Sub ImgBrows_ReplacesChosenBackgroundPicture()
-        Dim d As String = NewDir()
+        Dim d As String = NewProgramDir()
         Dim f As FPlay = Player()
         curMusic.name = "歌"
         Directory.CreateDirectory(d & "work\歌")
@@ -175,7 +156,7 @@ Public Class ControlTests
 
     <Fact>
     Public Sub ImgBrows_SearchedLyricsReplaceSongLrc()
-        Dim d As String = NewDir()
+        Dim d As String = NewProgramDir()
         Dim site As String = Path.Combine(Path.GetTempPath(), "amvsite" & Guid.NewGuid().ToString("N")) & "/"
         Directory.CreateDirectory(site & "lrc")
         File.WriteAllText(site & "lrc/song.txt", "[00:01.00]new line" & vbCrLf & "[00:05.00]second line" & vbCrLf)

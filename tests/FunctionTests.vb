@@ -1,15 +1,6 @@
 Public Class FunctionTests
     Private Const Key As String = "33251577"
 
-    ' A fresh program folder with data\ (and data\config.xml) in it.
-    Private Shared Function NewDir() As String
-        Dim d As String = Path.Combine(Path.GetTempPath(), "amv" & Guid.NewGuid().ToString("N")) & "\"
-        Directory.CreateDirectory(d & "data")
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "config.xml"), d & "data\config.xml")
-        Sub_Main.DirPath = d
-        Return d
-    End Function
-
     Private Shared ReadOnly Catalogue As String = String.Join(vbCrLf, {
         "[music]", "MName" & vbTab & "MInfor" & vbTab & "MType",
         "月亮代表我的心-邓丽君" & vbTab & "经典老歌" & vbTab & "流行歌曲,恋情男女",
@@ -19,7 +10,7 @@ Public Class FunctionTests
 
     <Fact>
     Public Sub Config_ModifyThenRead()
-        Dim cfg As String = NewDir() & "data\config.xml"
+        Dim cfg As String = NewProgramDir() & "data\config.xml"
         Assert.Equal("True", ReadXml(cfg, "视窗置前", "title"))
         Assert.True(ModifyXml(cfg, "视窗置前", "title", "False"))
         Assert.Equal("False", ReadXml(cfg, "视窗置前", "title"))
@@ -41,7 +32,7 @@ Public Class FunctionTests
 
     <Fact>
     Public Sub Catalogue_EncryptedArchive_UnpacksThroughFileJmJys()
-        Dim d As String = NewDir()
+        Dim d As String = NewProgramDir()
         Directory.CreateDirectory(d & "pack")
         File.WriteAllText(d & "pack\musi.mdb", Catalogue)
         Assert.True(ClsZip.ZipDir(d & "pack", d & "data\musime.rar"))
@@ -59,7 +50,7 @@ Public Class FunctionTests
 
     <Fact>
     Public Sub JmjmFile_WrongKeyOrName_Fails()
-        Dim d As String = NewDir()
+        Dim d As String = NewProgramDir()
         File.WriteAllText(d & "data\abcme.rar", "catalogue")
         Assert.True(JmjmFile(d & "data\abcme.rar", Key, "in"))
         Assert.False(JmjmFile(d & "data\abc.rar", "12345678", "out"))
@@ -69,7 +60,7 @@ Public Class FunctionTests
 
     <Fact>
     Public Sub DataSeek_CallerQueries()
-        Dim mdb As String = NewDir() & "data\musi.mdb"
+        Dim mdb As String = NewProgramDir() & "data\musi.mdb"
         File.WriteAllText(mdb, Catalogue)
         Assert.True(DataSeek(mdb, "music", "select MName,MInfor from music where (instr(MType,'恋情男') > 0 )"))
         Assert.Equal("经典老歌", MdbTable.Rows(0)(1))

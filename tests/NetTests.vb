@@ -7,21 +7,13 @@ Public Class NetTests
     Private Const Lyric As String = "http://mp3.search.example/m?tn=lyric&word="
     Private Const Image As String = "http://image.search.example/i?tn=image&word="
 
-    Private Shared Function NewDir() As String
-        Dim d As String = Path.Combine(Path.GetTempPath(), "amv" & Guid.NewGuid().ToString("N")) & "\"
-        Directory.CreateDirectory(d & "data")
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "config.xml"), d & "data\config.xml")
-        Sub_Main.DirPath = d
-        Return d
-    End Function
-
     Private Shared Function Gb(ByVal s As String) As String
         Return String.Concat(Encoding.GetEncoding("GB2312").GetBytes(s).Select(Function(b) "%" & b.ToString("x2")))
     End Function
 
     <Fact>
     Public Sub GetUpInfo_SearchSettingsAndCatalogue()
-        Dim d As String = NewDir()
+        Dim d As String = NewProgramDir()
         BaiduGcID = Nothing : BaiduYyID = Nothing : BaiduTpID = Nothing : SJKH = 0 : blnReg = False
         GetUpInfo()
         Assert.Equal(Lyric, BaiduGcID)
@@ -69,7 +61,7 @@ Public Class NetTests
 
     <Fact>
     Public Sub Lyrics_SiteFileAndSearch()
-        Dim d As String = NewDir()
+        Dim d As String = NewProgramDir()
         Dim a() As String = Nothing
         Assert.True(NetTextReadToArray(MYNET & "lrc/春天的雨.txt", a))
         Assert.Equal("[00:01.00]春天的雨轻轻地下", a(2))
@@ -90,7 +82,7 @@ Public Class NetTests
 
     <Fact>
     Public Sub SeekImage_SavesPictures()
-        Dim d As String = NewDir()
+        Dim d As String = NewProgramDir()
         BaiduTpID = Image : BaiduTpStep = 10 : ImgAllNum = 20 : SeekRun = True
         StrKey = "春天的雨" : SavePath = d & "work\春天的雨\"
         SeekImage()

@@ -5,13 +5,6 @@ Imports WMPLib
 ' The media player as FPlay wires it (FPlay.5 MPlayer_PlayStateChange), the wallpaper job and the
 ' Windows DLL entries (dllmap in App.config).
 Public Class PlayerTests
-    Private Shared Sub NewProgramDir()
-        Dim d As String = Path.Combine(Path.GetTempPath(), "amv" & Guid.NewGuid().ToString("N")) & "\"
-        Directory.CreateDirectory(d.Replace("\", "/") & "data")
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "config.xml"), d.Replace("\", "/") & "data/config.xml")
-        Sub_Main.DirPath = d
-    End Sub
-
     ' A silent 8 kHz 8-bit mono WAV of the given length.
     Private Shared Sub WriteWav(ByVal file As String, ByVal seconds As Double)
         Dim n As Integer = CInt(8000 * seconds)
@@ -51,7 +44,10 @@ Public Class PlayerTests
         Directory.CreateDirectory((DirPath & "work\song").Replace("\", "/"))
         Dim wav As String = DirPath & "work\song\song.wav"
         WriteWav(wav, 1.2)
+        Dim t As Boolean = FShow.Itself.Timer1.Enabled
+        FShow.Itself.Timer1.Enabled = False ' an open FShow would advance to the next song near the end
         Dim seen = PlayStates(wav, WMPPlayState.wmppsMediaEnded)
+        FShow.Itself.Timer1.Enabled = t
         Assert.Equal({WMPPlayState.wmppsTransitioning, WMPPlayState.wmppsPlaying, WMPPlayState.wmppsMediaEnded,
                       WMPPlayState.wmppsReady}, seen.ToArray())
         ' The handler took the length and size from the media when playing started.
