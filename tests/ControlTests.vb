@@ -177,4 +177,16 @@ Public Class ControlTests
         Assert.Contains("new line", File.ReadAllText(lrc))
         Assert.Equal("new line", arrlrcGc(0))
     End Sub
+
+    ' Job 27 up to Process.Start: a separator opens nothing, a link goes to Process.Start, which has no
+    ' shell to open it under Mono.
+    <Fact>
+    Public Sub ListBox4_LinkReachesProcessStart_SeparatorDoesNothing()
+        Dim f As FPlay = Player()
+        ReGetList4Lb()
+        f.ListBox4.SelectedIndex = f.ListBox4.Items.IndexOf("-------")
+        Dim ex As Exception = Record.Exception(Sub() f.ListBox4.SelectedIndex = f.ListBox4.Items.IndexOf("软件帮助"))
+        Assert.Contains("Process.Start", ex.StackTrace)
+        f.ListBox4.SelectedIndex = -1
+    End Sub
 End Class
