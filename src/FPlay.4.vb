@@ -230,7 +230,7 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
 
   
     Private Sub mnuJdtp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuJdtp.Click
-        Dim title As Boolean = mnuBjsd.Checked
+        Dim title As Boolean = mnuJdtp.Checked
         Dim e1 As Boolean = ModifyXml(DirPath & "data\config.xml", "较大图片", "title", CStr(title))
         If e1 Then
             ErrShow("较大图片设置成功！")

@@ -91,7 +91,7 @@ Partial Public Class FPlay
 
             strZk = Nothing
 
-            For I = 0 To UBound(arrLrcHx) * 2 - 1 Step 2
+            For I = 0 To UBound(arrLrcHx) * 2 + 1 Step 2
                 DataGridView2.Rows.Add()
                 DataGridView2.Rows(I).Height = 18
                 DataGridView2.Rows.Add()
@@ -371,7 +371,7 @@ Partial Public Class FPlay
                     ' If saving fails, strYp keeps the original .gif path, so the sheet is shown
                     ' without a background.
                     Try
-                        BgTuM.Save(DirPath & "picture\tempImg\yp.jpg")
+                        BgTuM.Save((DirPath & "picture\tempImg\yp.jpg").Replace("\", IO.Path.DirectorySeparatorChar))
                         g.Dispose()
                         g = Nothing
 

@@ -378,7 +378,7 @@ Public Class FShow
                 Me.Invoke(New GetPlayTime(AddressOf GetSongTime))
                 If getNextBackImg Then
                     getNextBackImg = False '获取下一张图片
-                    If collZpName.Count > 10 Then
+                    If collZpName.Count >= 10 Then
                         Randomize()
                         ' Gives 1..Count, for example 1..20 with 20 names, matching 1-based
                         ' indexing.

@@ -1065,7 +1065,7 @@ Module ModSub
         Dim mp3file As String
         Dim music4file As System.IO.FileInfo
 
-        If collZpName.Count > 10 Then Exit Sub
+        If collZpName.Count >= 10 Then Exit Sub
 
         musicImgJs = 0
         tempLength = 0

@@ -13,7 +13,7 @@ Public Class PlayerTests
     End Sub
 
     ' A silent 8 kHz 8-bit mono WAV of the given length.
-    Private Shared Sub WriteWav(ByVal file As String, ByVal seconds As Double)
+    Friend Shared Sub WriteWav(ByVal file As String, ByVal seconds As Double)
         Dim n As Integer = CInt(8000 * seconds)
         Using w As New BinaryWriter(IO.File.Create(file.Replace("\", "/")))
             w.Write("RIFF".ToCharArray()) : w.Write(36 + n) : w.Write("WAVEfmt ".ToCharArray())

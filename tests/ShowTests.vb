@@ -1,0 +1,220 @@
+Imports System.Reflection
+Imports WMPLib.WMPPlayState
+
+' Jobs 13, 15-19, 21, 22: lyrics, pictures, sheet music and settings on FShow while a local song plays.
+Public Class ShowTests
+    Implements IDisposable
+    Const Lrc As String = "[00:00.00]DO" & vbCrLf & "[00:01.50]REMI" & vbCrLf & "[00:03.00]FA" & vbCrLf & "[00:20.00]SOL" & vbCrLf & "[00:40.00]LA" & vbCrLf
+    Const NP As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+
+    ' New program folder with work\song (and its .lrc); FShow open with its worker; 本地音乐 chosen in FPlay (not shown).
+    Private Shared Function NewSong(Optional ByVal text As String = Nothing) As String
+        Dim d As String = NewProgramDir(), f As FPlay = FPlay.Itself, s As FShow = FShow.Itself
+        blnDmtms = True : f.mnuDmtms.Checked = True
+        SW = Screen.PrimaryScreen.WorkingArea.Width : SH = Screen.PrimaryScreen.WorkingArea.Height ' as Sub_Main sets them
+        Dim first As Boolean = Not s.IsHandleCreated
+        s.Show()
+        If first Then WaitFor(Function() s.Timer1.Enabled, 3)
+        s.Timer1.Enabled = False ' it would show FPlay
+        If Not f.ListL11.Items.Contains("本地音乐") Then FPlay.list4LB = "作者主页" : f.ListL11.Items.Add("本地音乐")
+        f.ListL11.SelectedItem = "本地音乐"
+        Directory.CreateDirectory(d & "work\song")
+        If text IsNot Nothing Then File.WriteAllText(d & "work\song\song.lrc", text)
+        Return d
+    End Function
+
+    ' The player stopped after each test, so no song plays on into the next.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        FPlay.Itself.MPlayer.Ctlcontrols.stop()
+        WaitFor(Function() playState <> wmppsPlaying)
+        netLinkPing = False : collZpName.Clear() : FPlay.Itself.mnuZpbj.Checked = False
+    End Sub
+
+    ' A click on song.wav in the 本机音乐 grid.
+    Private Shared Sub PlaySong()
+        PlayerTests.WriteWav(DirPath & "song.wav", 100)
+        GridSelectEnd(DirPath & "song.wav", "本地音乐")
+        Assert.True(WaitFor(Function() playState = wmppsPlaying))
+    End Sub
+
+    Private Shared Sub Pic(ByVal file As String, ByVal c As Color)
+        Using b As New Bitmap(120, 90), g As Graphics = Graphics.FromImage(b)
+            g.Clear(c)
+            b.Save(file.Replace("\", "/"), Imaging.ImageFormat.Bmp) ' > 10000 bytes, as the worker wants
+        End Using
+    End Sub
+
+    ' True when the frame FShow's worker last drew (and rendered to the window) shows c in its upper half.
+    Private Shared Function Shows(ByVal c As Color) As Boolean
+        Using b As New Bitmap(CInt(w0), CInt(h0)), g As Graphics = Graphics.FromImage(b)
+            CType(GetType(FShow).GetField("myBuffer", NP).GetValue(FShow.Itself), BufferedGraphics).Render(g)
+            Return {b.GetPixel(b.Width \ 4, b.Height \ 4), b.GetPixel(3 * b.Width \ 4, b.Height \ 4)}.All(
+                Function(p) Math.Abs(CInt(p.R) - c.R) + Math.Abs(CInt(p.G) - c.G) + Math.Abs(CInt(p.B) - c.B) < 12)
+        End Using
+    End Function
+
+    ' Answers the next modal dialog as its user would; Mono's FolderBrowserDialog is given the folder.
+    Private Shared Sub Answer(ByVal r As DialogResult, Optional ByVal folder As String = Nothing)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick,
+            Sub()
+                Dim w As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Modal)
+                If w Is Nothing Then Exit Sub
+                t.Dispose()
+                If folder IsNot Nothing Then CType(w.GetType().GetField("owner", NP).GetValue(w), FolderBrowserDialog).SelectedPath = folder
+                w.DialogResult = r
+            End Sub
+        t.Start()
+    End Sub
+
+    ' What the UI raises on a click: a label's Click, a grid's CellClick.
+    Private Shared Sub Raise(ByVal c As Control, ByVal name As String, ByVal e As EventArgs)
+        c.GetType().GetMethod(name, NP, Nothing, {e.GetType()}, Nothing).Invoke(c, {e})
+    End Sub
+
+    <Fact>
+    Public Sub Lyrics_FollowThePosition_AndTheOffset()
+        NewSong(Lrc)
+        PlaySong()
+        Assert.Equal({"DO", "REMI", "FA", "SOL", "LA"}, arrlrcGc)
+        Assert.True(WaitFor(Function() intDqh = 2))
+        Assert.Equal({"1", "1", "1", "0"}, arrLrcBj.Take(4)) ' per-character highlight of the lines reached
+        FShow.Itself.nuDown3.Value = 20 ' lyrics 20 s ahead
+        Assert.True(WaitFor(Function() intDqh = 3))
+    End Sub
+
+    <Fact>
+    Public Sub RefreshReloadsLrc_SearchOpensLyricSearch()
+        Dim d As String = NewSong(Lrc), f As FPlay = FPlay.Itself
+        PlaySong()
+        File.WriteAllText(d & "work\song\song.lrc", "[00:01.00]NEW")
+        netLinkPing = True ' 搜索歌词 is offered online only
+        f.MPlayer.Ctlcontrols.pause() ' the lyric commands are offered on pause
+        Assert.True(WaitFor(Function() playState = wmppsPaused))
+        f.mnuSxgc.PerformClick()
+        Assert.Equal({"NEW"}, arrlrcGc)
+        f.mnuSeekGc.PerformClick()
+        Assert.True(FImg.Visible AndAlso FImg.Text = "搜索网络歌词")
+        FImg.Close()
+    End Sub
+
+    <Fact>
+    Public Sub EditLineTimes_StampsPosition_SavedOnClose()
+        Dim d As String = NewSong(Lrc), f As FPlay = FPlay.Itself, g As DataGridView = f.DataGridView2
+        PlaySong()
+        f.mnuBjhx.PerformClick()
+        Assert.Equal("00:02", g.Rows(1).Cells(0).Value) ' 1.5 s
+        f.MPlayer.Ctlcontrols.currentPosition = 7
+        f.MPlayer.Ctlcontrols.play()
+        Assert.True(WaitFor(Function() playState = wmppsPlaying))
+        g.CurrentCell = g.Rows(1).Cells(0)
+        Raise(g, "OnCellClick", New DataGridViewCellEventArgs(0, 1))
+        Assert.Equal("00:07", g.Rows(1).Cells(0).Value)
+        Answer(DialogResult.Yes)
+        f.mnuGbgcpj.PerformClick()
+        Assert.Contains("[00:07]REMI", File.ReadAllText(d & "work\song\song.lrc"))
+        Assert.Equal(7.0F, arrLrcHx(Array.IndexOf(arrlrcGc, "REMI"))) ' reloaded
+    End Sub
+
+    <Fact>
+    Public Sub EditBeats_1To7_SavedAsTimeBeatsText()
+        Dim d As String = NewSong(Lrc), f As FPlay = FPlay.Itself, g As DataGridView = f.DataGridView2
+        PlaySong()
+        f.mnuBjzx.PerformClick()
+        For Each v As String In {"9", "0", "3"} ' typed over the beat of E, then leaving the cell
+            g.CurrentCell = g.Rows(3).Cells(2)
+            g.BeginEdit(True)
+            g.EditingControl.Text = v
+            g.CurrentCell = g.Rows(3).Cells(1)
+        Next
+        Assert.Equal("3", CStr(g.Rows(3).Cells(2).Value))
+        Answer(DialogResult.Yes)
+        f.mnuGbgcpj.PerformClick()
+        Dim saved As String = File.ReadAllText(d & "work\song\song.lrc")
+        Assert.Contains("[00:02]{1311}REMI", saved)
+        Assert.Contains("{11}LA", saved) ' the last line too
+        Assert.Equal("1311", arrLrcZx(1).zxc)
+    End Sub
+
+    <Fact>
+    Public Sub SlideShow_ShowsTheSongsPicturesInTurn()
+        Dim d As String = NewSong()
+        Dim cs() As Color = {Color.FromArgb(250, 10, 200), Color.FromArgb(10, 200, 250), Color.FromArgb(200, 250, 10)}
+        For i As Integer = 0 To 2 : Pic(d & "work\song\" & (i + 1) & ".jpg", cs(i)) : Next
+        PlaySong()
+        Dim seen As New HashSet(Of Integer) ' those that have filled a frame
+        Assert.True(WaitFor(Function()
+                                Dim i As Integer = Array.FindIndex(cs, AddressOf Shows)
+                                If i >= 0 Then seen.Add(i)
+                                Return seen.Count >= 2
+                            End Function, 90))
+    End Sub
+
+    <Fact>
+    Public Sub PhotoFolder_TenPhotosBecomeThePictures_FewerRefused()
+        Dim d As String = NewSong(), f As FPlay = FPlay.Itself, c As Color = Color.FromArgb(30, 220, 90)
+        Directory.CreateDirectory(d & "photos")
+        For i As Integer = 1 To 9 : Pic(d & "photos\" & i & ".bmp", c) : Next
+        Answer(DialogResult.OK, d & "photos")
+        f.mnuZpbj.PerformClick()
+        Assert.False(f.mnuZpbj.Checked OrElse collZpName.Count > 0) ' too few
+        Pic(d & "photos\10.bmp", c)
+        Answer(DialogResult.OK, d & "photos")
+        f.mnuZpbj.PerformClick()
+        Assert.True(f.mnuZpbj.Checked)
+        PlaySong()
+        Assert.True(WaitFor(Function() Shows(c), 60))
+    End Sub
+
+    <Fact>
+    Public Sub EditBackground_ThumbnailClickShowsPictureOnFShow()
+        Dim d As String = NewSong(), f As FPlay = FPlay.Itself, g As DataGridView = f.DataGridView2
+        Pic(d & "work\song\1.jpg", Color.Red)
+        Pic(d & "work\song\2.jpg", Color.Blue)
+        PlaySong()
+        f.mnuPjbj.PerformClick()
+        Assert.Equal("本机图片选择", FImg.Text)
+        Assert.EndsWith("2.jpg", g.Rows(1).Cells(0).ToolTipText)
+        Dim h As IntPtr = g.Handle ' as shown in FPlay
+        g.CurrentCell = g.Rows(1).Cells(0)
+        Raise(g, "OnCellClick", New DataGridViewCellEventArgs(0, 1))
+        Assert.Equal(Color.Blue.ToArgb(), CType(FShow.Itself.BackgroundImage, Bitmap).GetPixel(5, 5).ToArgb())
+        f.mnuGbbjpj.PerformClick()
+        Assert.True(FImg.IsDisposed AndAlso Not g.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub Sheet_ToggledOverFShow_TransparencyAndPart_InWindow()
+        Dim d As String = NewSong(), f As FPlay = FPlay.Itself, s As FShow = FShow.Itself
+        Using b As New Bitmap(200, 100), g As Graphics = Graphics.FromImage(b)
+            g.Clear(Color.Blue)
+            b.Save(d.Replace("\", "/") & "work/song/song.gif", Imaging.ImageFormat.Gif)
+        End Using
+        PlaySong()
+        Assert.True(WaitFor(Function() s.LabYp.Enabled AndAlso f.mnuCkyp.Enabled))
+        Raise(s.LabYp, "OnClick", EventArgs.Empty)
+        Assert.True(blnShowYp AndAlso s.nuDown1.Enabled)
+        s.nuDown1.Value = 150
+        s.nuDown2.Value = 4
+        Assert.Equal(New Size(200, 40), ypImg.Size)
+        Assert.InRange(CInt(ypImg.GetPixel(5, 5).A), 148, 152)
+        Raise(s.LabYp, "OnClick", EventArgs.Empty)
+        Assert.False(blnShowYp OrElse s.nuDown1.Enabled)
+        f.mnuCkyp.PerformClick()
+        Assert.True(FWeb.Visible AndAlso FWeb.Text = "song" AndAlso File.Exists(d & "picture\tempImg\yp.jpg"))
+        FWeb.Close()
+    End Sub
+
+    <Fact>
+    Public Sub Settings_AppliedAtOnce_AndSaved()
+        Dim d As String = NewSong(), f As FPlay = FPlay.Itself
+        f.mnuBjsd.Checked = False : f.mnuJdtp.Checked = False : f.mnuSczq.Checked = True
+        For Each m As ToolStripMenuItem In {f.mnuJdtp, f.mnuBjsd, f.mnuSczq, f.mnuDmtms}
+            m.PerformClick()
+        Next
+        Assert.Equal({"True", "True", "False", "False"}, {"较大图片", "背景速度", "视窗置前", "多媒体模式"}.Select(Function(k) ReadXml(d & "data\config.xml", k, "title")))
+        Assert.True(ImgMaxSize = 300 AndAlso FShow.bcX = 2 AndAlso Not (FShow.Itself.TopMost OrElse blnDmtms OrElse FShow.Itself.Visible))
+        f.mnuDmtms.PerformClick()
+        Assert.True(blnDmtms AndAlso FShow.Itself.Visible)
+    End Sub
+End Class
