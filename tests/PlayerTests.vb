@@ -21,6 +21,7 @@ Public Class PlayerTests
         Dim seen As New List(Of WMPPlayState)
         Dim mp As AxWMPLib.AxWindowsMediaPlayer = FPlay.Itself.MPlayer
         Dim rec As AxWMPLib._WMPOCXEvents_PlayStateChangeEventHandler = Sub(s, e) seen.Add(playState)
+        WaitFor(Function() False, 0.2) ' states an earlier test left queued are raised first
         AddHandler mp.PlayStateChange, rec
         Try
             curMusic.link = url

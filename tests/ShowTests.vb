@@ -200,6 +200,7 @@ Public Class ShowTests
         Assert.InRange(CInt(ypImg.GetPixel(5, 5).A), 148, 152)
         Raise(s.LabYp, "OnClick", EventArgs.Empty)
         Assert.False(blnShowYp OrElse s.nuDown1.Enabled)
+        If FWeb.IsDisposed Then f.mnuCkyp.PerformClick() ' a closed window is only reopened by the first click
         f.mnuCkyp.PerformClick()
         Assert.True(FWeb.Visible AndAlso FWeb.Text = "song" AndAlso File.Exists(d & "picture\tempImg\yp.jpg"))
         FWeb.Close()
