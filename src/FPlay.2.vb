@@ -341,7 +341,7 @@ Partial Public Class FPlay
                     '循环每一个文件
                     For Each file In pgcFiles
                         Dim strFile As String
-                        strFile = file.FullName
+                        strFile = Replace(file.FullName, "/", "\")
 
                         bytPos = InStrRev(file.FullName, "\")      '先得到目录及文件名
                         ' The extension is the last three characters, upper-cased, so "a.zlp" and
@@ -586,7 +586,7 @@ Partial Public Class FPlay
             ReDim arrCurMusic(maxsub)   '给目前数组分配空间
 
             For i1 = 0 To maxsub
-                arrAllMusic(i1) = s(i1)
+                arrAllMusic(i1) = Replace(s(i1), "/", "\")
             Next
 
 
@@ -637,7 +637,7 @@ Partial Public Class FPlay
             '循环每一个文件
             For Each file In pgcFiles
                 Dim strFile As String
-                strFile = file.FullName
+                strFile = Replace(file.FullName, "/", "\")
 
                 bytPos = InStrRev(file.FullName, "\")      '先得到目录及文件名
                 strExt = UCase(Strings.Right(strFile, 3))

@@ -188,7 +188,7 @@ Partial Public Class FPlay
         '==================================================
         '文件关联
         If File.Exists(ZlpFile) Then
-            sIndex = Array.IndexOf(arrListL11, "本机音乐")
+            sIndex = Array.IndexOf(arrListL11, "本地音乐")
             ListL11.SelectedIndex = sIndex
 
             Dim targetDir As String = DirPath & "work"
@@ -217,6 +217,7 @@ Partial Public Class FPlay
                     arrCurMusic = CType(arrAllMusic.Clone, String())
                     WriteToGrid()
                     DataGridView1.Rows.Item(0).Cells(1).Selected = True
+                    DataGridView1.CurrentCell = DataGridView1.Rows.Item(0).Cells(1)
                     DataGridView1_CellContentClick(sender, Nothing)
                 End If
             End If

@@ -1035,7 +1035,7 @@ Module ModSub
 
         mystrgc = FPlay.Itself.ListL11.SelectedIndex
         Address = Nothing
-        If FPlay.Itself.ListL11.Items(mystrgc) = "本机音乐" Then
+        If FPlay.Itself.ListL21.Text = "本机音乐" Then
             myWorkDir = Mid(curMusic.link, 1, InStrRev(curMusic.link, "\"))
             Address = myWorkDir & curMusic.name & ".lrc"
         Else
