@@ -289,6 +289,7 @@ Public Class FShow
                     If Not IO.File.Exists(L) Then
                         Dim xc8 As New Threading.Thread(AddressOf ModSub.Compression)
                         xc8.Start()
+                        xc8.Join() ' Compression reads curMusic.name, which PlayNext below changes
                     End If
                 End If
                 FPlay.Itself.mnuCkyp.Enabled = False

@@ -22,8 +22,10 @@ Public Class LocalMusicTests
         Return FPlay.Itself
     End Function
 
-    ' No player window left open for the next test class.
+    ' No song playing and no player window left for the next test class.
     Public Sub Dispose() Implements IDisposable.Dispose
+        FPlay.Itself.MPlayer.Ctlcontrols.stop()
+        WaitFor(Function() playState <> WMPLib.WMPPlayState.wmppsPlaying, 2)
         FPlay.Itself.Dispose()
     End Sub
 
@@ -92,13 +94,9 @@ Public Class LocalMusicTests
     End Sub
 
     Private Shared Function Entries(ByVal zlp As String) As String()
-        Try
-            Using z As New ZipFile(zlp.Replace("\", "/"))
-                Return z.Cast(Of ZipEntry).Select(Function(e) e.Name).ToArray()
-            End Using
-        Catch ex As Exception
-            Return {} ' missing, or still being written
-        End Try
+        Using z As New ZipFile(zlp.Replace("\", "/"))
+            Return z.Cast(Of ZipEntry).Select(Function(e) e.Name).ToArray()
+        End Using
     End Function
 
     ' The names in the grid's first rows, two per row.
@@ -204,9 +202,9 @@ Public Class LocalMusicTests
         netLinkPing = True
         f.MPlayer.Ctlcontrols.currentPosition = curMusic.yysc - 1.5
         GetType(FShow).GetMethod("GetSongTime", Nf).Invoke(FShow.Itself, Nothing) ' FShow's worker polls this
-        netLinkPing = False
+        netLinkPing = False : SeekRun = False ' no picture search left running for c
         Assert.EndsWith("c.wma", f.MPlayer.URL)
-        Assert.True(WaitFor(Function() Entries(DirPath & "music\a.zlp").Contains("5.jpg")))
+        Assert.Contains("5.jpg", Entries(DirPath & "music\a.zlp"))
     End Sub
 
     <Fact>
