@@ -13,11 +13,7 @@ Public Class LocalMusicTests
         netLinkPing = False
         SW = Screen.PrimaryScreen.WorkingArea.Width : SH = Screen.PrimaryScreen.WorkingArea.Height
         FPlay.Itself.Dispose()
-        ' FShow's endless worker must not start under xunit's context, which would wait for it to end.
-        Dim c As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
-        Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
         FShow.Itself.Show()
-        Threading.SynchronizationContext.SetSynchronizationContext(c)
         FPlay.Itself.Show()
         Return FPlay.Itself
     End Function

@@ -13,6 +13,8 @@ Public Module TestEnv
         File.WriteAllText(d & "AutoMV.exe", "")
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "picture", "zlp_file.ico"), d & "picture\zlp_file.ico")
         Sub_Main.DirPath = d
+        ' The program's context rather than xunit's, which would wait for FShow's endless worker to end.
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Return d
     End Function
 
