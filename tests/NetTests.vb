@@ -120,4 +120,20 @@ Public Class NetTests
             WebRequest.DefaultWebProxy = saved
         End Try
     End Sub
+
+    ' Job 21, the site's part: a sheet only the site holds is found and fetched into the song's folder.
+    <Fact>
+    Public Sub YpCheck_SiteSheetFetchedIntoWork()
+        Dim d As String = NewProgramDir()
+        curMusic.name = "春天的雨"
+        Directory.CreateDirectory(d & "work\春天的雨")
+        netLinkPing = True
+        Try
+            YpCheck()
+        Finally
+            netLinkPing = False
+        End Try
+        Assert.Equal("网络G", FPlay.ypcd)
+        Assert.True(File.Exists(d & "work\春天的雨\春天的雨.gif"))
+    End Sub
 End Class
