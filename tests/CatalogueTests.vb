@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports WMPLib
 
 ' The online catalogue (jobs 8-12, 25) on FPlay started online against the stand-in site.
@@ -15,10 +14,7 @@ Public Class CatalogueTests
     Private Shared Function Online() As FPlay
         Dim mdb As String = NewProgramDir() & "data\musi.mdb"
         netLinkPing = True
-        SW = Screen.PrimaryScreen.WorkingArea.Width : SH = Screen.PrimaryScreen.WorkingArea.Height
-        FPlay.Itself.Dispose()
-        FShow.Itself.Show()
-        FPlay.Itself.Show()
+        StartForms()
         Assert.True(WaitFor(Function() DataSeek(mdb, "artor", "select MType from artor where (MArtor='Tom Miller')") AndAlso
                                 CStr(MdbTable.Rows(0)(0)) = "欧美歌手" AndAlso BaiduYyID <> Nothing, 30))
         Return FPlay.Itself
@@ -37,7 +33,7 @@ Public Class CatalogueTests
     ' A click on a grid cell as the grid raises it.
     Private Shared Sub ClickCell(ByVal g As DataGridView, ByVal r As Integer, ByVal c As Integer)
         g.CurrentCell = g.Rows(r).Cells(c)
-        GetType(DataGridView).GetMethod("OnCellContentClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New DataGridViewCellEventArgs(c, r)})
+        Raise(g, "OnCellContentClick", New DataGridViewCellEventArgs(c, r))
     End Sub
 
     Private Shared Function Msg(ByVal f As FPlay) As String

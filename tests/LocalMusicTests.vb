@@ -11,11 +11,7 @@ Public Class LocalMusicTests
     Private Shared Function Open(Optional ByVal fresh As Boolean = True) As FPlay
         If fresh Then NewProgramDir()
         netLinkPing = False
-        SW = Screen.PrimaryScreen.WorkingArea.Width : SH = Screen.PrimaryScreen.WorkingArea.Height
-        FPlay.Itself.Dispose()
-        FShow.Itself.Show()
-        FPlay.Itself.Show()
-        Return FPlay.Itself
+        Return StartForms()
     End Function
 
     ' No song playing and no player window left for the next test class.
@@ -23,20 +19,6 @@ Public Class LocalMusicTests
         FPlay.Itself.MPlayer.Ctlcontrols.stop()
         WaitFor(Function() playState <> WMPLib.WMPPlayState.wmppsPlaying, 2)
         FPlay.Itself.Dispose()
-    End Sub
-
-    ' Answers the next modal window (message box, or Mono's file/folder dialog after fill) with r.
-    Private Shared Sub Answer(ByVal r As DialogResult, Optional ByVal fill As Action(Of Object) = Nothing)
-        Dim t As New Timer With {.Interval = 100}, n As Integer
-        AddHandler t.Tick, Sub()
-                               Dim w As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) o.Modal)
-                               n += 1
-                               If w Is Nothing AndAlso n < 100 Then Exit Sub
-                               t.Dispose()
-                               If fill IsNot Nothing Then fill(w.GetType().GetField("owner", Nf).GetValue(w))
-                               If w IsNot Nothing Then w.DialogResult = r
-                           End Sub
-        t.Start()
     End Sub
 
     Private Shared Sub Pick(ByVal l As ListBox, ByVal i As Integer)
@@ -59,12 +41,12 @@ Public Class LocalMusicTests
     Private Shared Sub Click(ByVal f As FPlay, ByVal row As Integer, ByVal col As Integer)
         f.DataGridView1.CurrentCell = f.DataGridView1.Rows(row).Cells(col)
         For Each m As String In {"OnCellClick", "OnCellContentClick"}
-            GetType(DataGridView).GetMethod(m, Nf).Invoke(f.DataGridView1, {New DataGridViewCellEventArgs(col, row)})
+            Raise(f.DataGridView1, m, New DataGridViewCellEventArgs(col, row))
         Next
     End Sub
 
     Private Shared Sub RightClick(ByVal f As FPlay)
-        GetType(Control).GetMethod("OnMouseDown", Nf).Invoke(f.DataGridView1, {New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)})
+        Raise(f.DataGridView1, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
     End Sub
 
     ' A .zlp as the program packs it: name.wma and n pictures.

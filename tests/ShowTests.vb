@@ -53,25 +53,6 @@ Public Class ShowTests
         End Using
     End Function
 
-    ' Answers the next modal dialog as its user would; Mono's FolderBrowserDialog is given the folder.
-    Private Shared Sub Answer(ByVal r As DialogResult, Optional ByVal folder As String = Nothing)
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick,
-            Sub()
-                Dim w As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Modal)
-                If w Is Nothing Then Exit Sub
-                t.Dispose()
-                If folder IsNot Nothing Then CType(w.GetType().GetField("owner", NP).GetValue(w), FolderBrowserDialog).SelectedPath = folder
-                w.DialogResult = r
-            End Sub
-        t.Start()
-    End Sub
-
-    ' What the UI raises on a click: a label's Click, a grid's CellClick.
-    Private Shared Sub Raise(ByVal c As Control, ByVal name As String, ByVal e As EventArgs)
-        c.GetType().GetMethod(name, NP, Nothing, {e.GetType()}, Nothing).Invoke(c, {e})
-    End Sub
-
     <Fact>
     Public Sub Lyrics_FollowThePosition_AndTheOffset()
         NewSong(Lrc)
@@ -155,11 +136,11 @@ Public Class ShowTests
         Dim d As String = NewSong(), f As FPlay = FPlay.Itself, c As Color = Color.FromArgb(30, 220, 90)
         Directory.CreateDirectory(d & "photos")
         For i As Integer = 1 To 9 : Pic(d & "photos\" & i & ".bmp", c) : Next
-        Answer(DialogResult.OK, d & "photos")
+        Answer(DialogResult.OK, Sub(dlg) CType(dlg, FolderBrowserDialog).SelectedPath = d & "photos")
         f.mnuZpbj.PerformClick()
         Assert.False(f.mnuZpbj.Checked OrElse collZpName.Count > 0) ' too few
         Pic(d & "photos\10.bmp", c)
-        Answer(DialogResult.OK, d & "photos")
+        Answer(DialogResult.OK, Sub(dlg) CType(dlg, FolderBrowserDialog).SelectedPath = d & "photos")
         f.mnuZpbj.PerformClick()
         Assert.True(f.mnuZpbj.Checked)
         PlaySong()

@@ -1,16 +1,7 @@
 Imports Microsoft.Win32
 
 Public Class StartTests
-    ' FPlay's Load and Shown run once per window, so each test starts a new one, as at start.
-    Private Shared Function StartForms() As FPlay
-        SW = Screen.PrimaryScreen.WorkingArea.Width : SH = Screen.PrimaryScreen.WorkingArea.Height
-        FPlay.Itself.Dispose()
-        FShow.Itself.Show()
-        FPlay.Itself.Show()
-        WaitFor(Function() FPlay.Itself.ListL11.Items.Count > 0)
-        Return FPlay.Itself
-    End Function
-
+    ' FPlay's Load and Shown run once per window, so each test starts a new one (StartForms), as at start.
     <Fact>
     Public Sub Start_Offline_ShowsFShowThenFPlayWithLocalMusicOnly()
         NewProgramDir()
