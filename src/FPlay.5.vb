@@ -117,6 +117,7 @@ Partial Public Class FPlay
             Dim t As New Threading.Thread(AddressOf ModControl.YpCheck)
             t.Start()
             Itself.mnuCzysb.Enabled = True
+            Itself.mnuBjZm.Enabled = True
 
 
 

@@ -72,6 +72,8 @@ Public Class FShow
 
         ' Raises SizeChanged, which returns early because blnFShowOk is still False.
         Me.Size = New Size(x00, y00)
+        ' Worker threads (GetLrc, DownLoadYpImg) show Panel1: its controls' windows are made here, on this thread.
+        Panel1.Visible = True : Panel1.Visible = False
 
         w0 = Me.DisplayRectangle.Width
         h0 = Me.DisplayRectangle.Height

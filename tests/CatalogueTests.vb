@@ -59,6 +59,25 @@ Public Class CatalogueTests
         Assert.Equal(MYNET & "music/春天的雨.wma", f.MPlayer.URL)
     End Sub
 
+    ' Jobs 13, 21 online: after a song's lyrics and sheet came from the site, FShow's offset and sheet
+    ' controls are the UI thread's and work.
+    <Fact>
+    Public Sub SiteLyricsAndSheet_OffsetAndSheetControlsWork()
+        FShow.Itself.Dispose() ' a new FShow, whose Panel1 nothing has shown yet
+        Dim f As FPlay = Online(), s As FShow = FShow.Itself
+        Pick(f.ListL11, "流行歌曲") : Pick(f.ListL21, "华语流行") : Pick(f.ListL31, "中文金曲")
+        ClickCell(f.DataGridView1, 0, 1) ' 春天的雨
+        Assert.True(WaitFor(Function() arrlrcGc IsNot Nothing AndAlso s.LabYp.Enabled AndAlso playState = WMPPlayState.wmppsPlaying, 30))
+        Assert.False({s.Panel1, s.nuDown3, s.LabYp, s.nuDown1}.Any(Function(c) c.InvokeRequired))
+        f.MPlayer.Ctlcontrols.currentPosition = 1
+        s.nuDown3.Value = 8
+        Assert.True(WaitFor(Function() intDqh = 2)) ' the 8 s line at 1 s
+        Raise(s.LabYp, "OnClick", EventArgs.Empty)
+        Assert.True(blnShowYp AndAlso s.nuDown1.Enabled AndAlso ypImg IsNot Nothing)
+        Raise(s.LabYp, "OnClick", EventArgs.Empty)
+        Assert.False(blnShowYp)
+    End Sub
+
     ' Job 9: 歌手 → region lists its singers; a singer lists the songs naming them.
     <Fact>
     Public Sub Singers_RegionListsSingers_SingerListsSongs()

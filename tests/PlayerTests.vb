@@ -67,22 +67,30 @@ Public Class PlayerTests
         Assert.Equal(0.0, FPlay.Itself.MPlayer.currentMedia.duration)
     End Sub
 
-    ' Job 20: the current picture is written over the desktop wallpaper file named in the registry.
+    ' Job 20: once a song plays, the current picture is written over the desktop wallpaper file named in the registry.
     <Fact>
     Public Sub Wallpaper_IsWrittenOverTheDesktopFile()
         NewProgramDir()
-        curMusic.name = "song" : musicImgJs = 2
+        curMusic.name = "song"
         Directory.CreateDirectory((DirPath & "work\song").Replace("\", "/"))
-        Using b As New Bitmap(40, 30)
+        Using b As New Bitmap(40, 30), g As Graphics = Graphics.FromImage(b)
+            g.Clear(Color.Blue)
             b.Save((DirPath & "work\song\1.jpg").Replace("\", "/"), Imaging.ImageFormat.Jpeg)
         End Using
         Dim f As FPlay = FPlay.Itself ' its player stand-in provides the desktop's Wallpaper value
         Dim wall As String = CStr(Registry.CurrentUser.OpenSubKey("Control Panel\Desktop").GetValue("Wallpaper"))
         If File.Exists(wall) Then File.Delete(wall)
-        f.mnuBjZm.Enabled = True
+        f.mnuBjZm.Enabled = False ' as a song start leaves it
+        WriteWav(DirPath & "work\song\song.wav", 5)
+        PlayStates(DirPath & "work\song\song.wav", WMPPlayState.wmppsPlaying)
+        Assert.True(f.mnuBjZm.Enabled)
+        f.MPlayer.Ctlcontrols.stop()
+        WaitFor(Function() playState = WMPPlayState.wmppsStopped)
+        musicImgJs = 2
         f.mnuBjZm.PerformClick()
         Using b As New Bitmap(New MemoryStream(File.ReadAllBytes(wall)))
             Assert.Equal(New Size(40, 30), b.Size)
+            Assert.True(b.GetPixel(20, 15).B > 200 AndAlso b.GetPixel(20, 15).R < 50)
         End Using
         Assert.Equal("BM", Text.Encoding.ASCII.GetString(File.ReadAllBytes(wall), 0, 2))
     End Sub
