@@ -45,7 +45,8 @@ Partial Module ModFunction
     ' The picture is read from memory, so the file stays free to be replaced or deleted.
     Friend Function GetImgForArray(ByVal f As String) As Bitmap
         Try
-            Return New Bitmap(New MemoryStream(File.ReadAllBytes(f)))
+            Dim b As New Bitmap(New MemoryStream(File.ReadAllBytes(f)))
+            Return If(b.Width > 0, b, Nothing) ' under Mono bytes that are no picture give a Bitmap whose Width throws
         Catch ex As Exception
             Return Nothing
         End Try

@@ -160,6 +160,7 @@ Module ModWlds
             ' gets a beat of "1"; for example "你好" gives "11".
             If intStart > 0 AndAlso intEnd > intStart Then  '如果有歌词中文字的节拍 
                 Sub_Main.arrLrcZx(n).zxc = Mid(strName, intStart + 1, intEnd - intStart - 1)
+                Sub_Main.arrlrcGc(n) = "<" & Sub_Main.arrLrcZx(n).zxc & ">" & Mid(strName, intEnd + 1) ' the form its readers split
 
             Else
 

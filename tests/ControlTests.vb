@@ -146,6 +146,9 @@ Public Class ControlTests
         ImgWritToGrid({New Bitmap(100, 80)}, {dest})
         f.DataGridView2.CurrentCell = f.DataGridView2.Rows(0).Cells(0)
         Dim w As New ImgBrows With {.Text = "本机图片选择"}
+        File.WriteAllText(d & "notes.txt", "不是图片 notes")
+        w.LoadPicture(d & "notes.txt") ' no picture: refused (图片无法打开！), nothing else changes
+        Assert.True(w.PictureBox1.Image Is Nothing AndAlso Not w.tolTh.Enabled)
         w.LoadPicture(d & "new.png")
         w.tolTh.PerformClick()
         Assert.False(w.tolTh.Enabled)

@@ -115,6 +115,12 @@ Public Class ShowTests
         Assert.Contains("[00:02]{1311}REMI", saved)
         Assert.Contains("{11}LA", saved) ' the last line too
         Assert.Equal("1311", arrLrcZx(1).zxc)
+        Assert.Equal("<1311>REMI", arrlrcGc(1)) ' drawn as REMI
+        f.mnuBjzx.PerformClick() ' a second edit offers the saved beats
+        Assert.Equal({"R", "E", "M", "I", "1", "3", "1", "1"}, {2, 3}.SelectMany(Function(r) Enumerable.Range(1, 4).Select(Function(c) CStr(g.Rows(r).Cells(c).Value))))
+        Answer(DialogResult.Yes)
+        f.mnuGbgcpj.PerformClick()
+        Assert.Equal(saved, File.ReadAllText(d & "work\song\song.lrc"))
     End Sub
 
     <Fact>
