@@ -719,6 +719,9 @@ Module ModSub
             gsUn = curMusicStr
         End If
 
+        myPoint = InStr(gsUn, ".")
+        If myPoint > 0 Then gsUn = Mid(gsUn, 1, myPoint - 1)
+
         myPoint = InStr(gsUn, "-")
         If myPoint > 0 Then
             If FPlay.Itself.ListL11.Items(FPlay.Itself.ListL11.SelectedIndex) = "本地音乐" Then
@@ -729,9 +732,6 @@ Module ModSub
 
             gsUn = Trim(Mid(gsUn, 1, myPoint - 1))
         End If
-
-        myPoint = InStr(gsUn, ".")
-        If myPoint > 0 Then gsUn = Mid(gsUn, 1, myPoint - 1)
 
         '=================================================================================================
         curMusic.name = gsUn

@@ -1068,6 +1068,7 @@ L0:
 
         CheckCol1.Width = 18
         CheckCol2.Width = 18
+        CheckCol1.ReadOnly = True : CheckCol2.ReadOnly = True ' only DataGridView1_CellClick flips them
 
         ' Leaves room for the two 18-pixel checkbox columns; for example a width of 400 gives 180
         ' for each link column.

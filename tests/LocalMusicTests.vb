@@ -26,9 +26,9 @@ Public Class LocalMusicTests
         l.SelectedIndex = i
     End Sub
 
-    ' 本机音乐 → 选择文件: in\a.wma, b.wma, c.wma picked in the dialog.
+    ' 本机音乐 → 选择文件: in\a.wma, b.wma, c-李四.wma picked in the dialog.
     Private Shared Function ChooseFiles() As FPlay
-        Dim f As FPlay = Open(), files = {"a", "b", "c"}.Select(Function(n) DirPath & "in\" & n & ".wma").ToArray()
+        Dim f As FPlay = Open(), files = {"a", "b", "c-李四"}.Select(Function(n) DirPath & "in\" & n & ".wma").ToArray()
         Directory.CreateDirectory(DirPath & "in")
         Array.ForEach(files, Sub(s) File.Copy(Wma, s))
         Pick(f.ListL21, 0)
@@ -43,6 +43,16 @@ Public Class LocalMusicTests
         For Each m As String In {"OnCellClick", "OnCellContentClick"}
             Raise(f.DataGridView1, m, New DataGridViewCellEventArgs(col, row))
         Next
+    End Sub
+
+    ' A left click in a grid cell as the user makes it, the grid's own handling included.
+    Private Shared Sub MouseClick(ByVal f As FPlay, ByVal row As Integer, ByVal col As Integer)
+        Dim r As Rectangle = f.DataGridView1.GetCellDisplayRectangle(col, row, False)
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)
+        For Each m As String In {"OnMouseDown", "OnMouseUp", "OnMouseClick"}
+            Raise(f.DataGridView1, m, e)
+        Next
+        f.DataGridView1.EndEdit() ' what leaving the cell commits
     End Sub
 
     Private Shared Sub RightClick(ByVal f As FPlay)
@@ -108,7 +118,11 @@ Public Class LocalMusicTests
     Public Sub ChooseFiles_TwoPerRow_ClickPlaysWithLrcBeside()
         Dim f As FPlay = ChooseFiles()
         File.WriteAllLines(DirPath & "in\b.lrc", Enumerable.Range(1, 6).Select(Function(i) "[00:0" & i & ".00]line " & i))
-        Assert.Equal({"a.wma", "b.wma", "c.wma", Nothing}, Names(f, 2))
+        Assert.Equal({"a.wma", "b.wma", "c-李四.wma", Nothing}, Names(f, 2))
+        MouseClick(f, 0, 0)
+        Assert.False(f.DataGridView1.Rows(0).Cells(0).Value) ' a unticked, then ticked again
+        MouseClick(f, 0, 0)
+        Assert.True(f.DataGridView1.Rows(0).Cells(0).Value)
         Click(f, 0, 3)
         Assert.EndsWith("b.wma", f.MPlayer.URL)
         Assert.True(Playing())
@@ -171,7 +185,8 @@ Public Class LocalMusicTests
         Assert.False(f.DataGridView1.Rows(0).Cells(0).Value)
         f.mnuYyqx.PerformClick()
         Assert.Equal(3, selMusicList.Count)
-        Click(f, 0, 2) ' untick b
+        MouseClick(f, 0, 2) ' untick b
+        Assert.False(f.DataGridView1.Rows(0).Cells(2).Value)
         Click(f, 0, 1)
         Assert.True(Playing())
         For i As Integer = 1 To 5
@@ -181,7 +196,8 @@ Public Class LocalMusicTests
         f.MPlayer.Ctlcontrols.currentPosition = curMusic.yysc - 1.5
         GetType(FShow).GetMethod("GetSongTime", Nf).Invoke(FShow.Itself, Nothing) ' FShow's worker polls this
         netLinkPing = False : SeekRun = False ' no picture search left running for c
-        Assert.EndsWith("c.wma", f.MPlayer.URL)
+        Assert.EndsWith("c-李四.wma", f.MPlayer.URL)
+        Assert.True(WaitFor(Function() FShow.Itself.Text.Contains("歌手：李四 ")))
         Assert.Contains("5.jpg", Entries(DirPath & "music\a.zlp"))
     End Sub
 
