@@ -47,6 +47,7 @@ Public Class LocalMusicTests
 
     ' A left click in a grid cell as the user makes it, the grid's own handling included.
     Private Shared Sub MouseClick(ByVal f As FPlay, ByVal row As Integer, ByVal col As Integer)
+        f.DataGridView1.ReadOnly = False ' as a visit to 音乐搜索 leaves the grid
         Dim r As Rectangle = f.DataGridView1.GetCellDisplayRectangle(col, row, False)
         Dim e As New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)
         For Each m As String In {"OnMouseDown", "OnMouseUp", "OnMouseClick"}
