@@ -131,6 +131,25 @@ Public Class CatalogueTests
         Assert.True(WaitFor(Function() f.MPlayer.URL = DirPath & "work\月光小路.wma", 20))
     End Sub
 
+    ' Jobs 12, 6 online: a site song played to its end is archived with the pictures the search found as
+    ' music\<name>.zlp, which 已听音乐 then lists and plays.
+    <Fact>
+    Public Sub SiteSongPlayedToItsEnd_ArchivedThenListedInPlayedMusic()
+        Dim f As FPlay = Online(), w As String = DirPath & "work\樱花之歌"
+        Pick(f.ListL11, "全部音乐")
+        Dim c As DataGridViewCell = f.DataGridView1.Rows.Cast(Of DataGridViewRow).SelectMany(Function(r) r.Cells.Cast(Of DataGridViewCell)).First(Function(x) CStr(x.Value) = "樱花之歌")
+        ClickCell(f.DataGridView1, c.RowIndex, c.ColumnIndex) ' 100 s
+        Assert.True(WaitFor(Function() playState = WMPPlayState.wmppsPlaying AndAlso GetFileNum(w, "jpg") >= 5, 40))
+        f.MPlayer.Ctlcontrols.currentPosition = 45 ' where the song itself is fetched into work\
+        Assert.True(WaitFor(Function() File.Exists(w & "\樱花之歌.wma"), 30))
+        f.MPlayer.Ctlcontrols.currentPosition = curMusic.yysc - 1
+        Assert.True(WaitFor(Function() File.Exists(DirPath & "music\樱花之歌.zlp"), 20))
+        Pick(f.ListL11, "本地音乐") : Pick(f.ListL21, "已听音乐")
+        Assert.Equal("樱花之歌.zlp", f.DataGridView1.Rows(0).Cells(1).Value)
+        ClickCell(f.DataGridView1, 0, 1)
+        Assert.True(WaitFor(Function() f.MPlayer.URL = w & "\樱花之歌.wma" AndAlso playState = WMPPlayState.wmppsPlaying))
+    End Sub
+
     ' Job 25: 重启音乐画面, 百度, 中止 / 搜索.
     <Fact>
     Public Sub Commands_RestartPictures_Baidu_CancelOrSiteSearch()
