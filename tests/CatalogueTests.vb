@@ -4,9 +4,11 @@ Imports WMPLib
 Public Class CatalogueTests
     Implements IDisposable
 
-    ' Offline again, and the player window with its playing song gone, for other test classes.
+    ' Stopped and offline again, and the player window gone, for other test classes.
     Public Sub Dispose() Implements IDisposable.Dispose
-        netLinkPing = False
+        FPlay.Itself.MPlayer.Ctlcontrols.stop()
+        WaitFor(Function() playState <> WMPPlayState.wmppsPlaying, 2)
+        netLinkPing = False : SeekRun = False
         FPlay.Itself.Dispose()
     End Sub
 
@@ -63,7 +65,6 @@ Public Class CatalogueTests
     ' controls are the UI thread's and work.
     <Fact>
     Public Sub SiteLyricsAndSheet_OffsetAndSheetControlsWork()
-        FShow.Itself.Dispose() ' a new FShow, whose Panel1 nothing has shown yet
         Dim f As FPlay = Online(), s As FShow = FShow.Itself
         Pick(f.ListL11, "流行歌曲") : Pick(f.ListL21, "华语流行") : Pick(f.ListL31, "中文金曲")
         ClickCell(f.DataGridView1, 0, 1) ' 春天的雨

@@ -47,6 +47,19 @@ Public Class ControlTests
         End Using
     End Sub
 
+    ' FShow's lyric offset and sheet controls get their windows when FShow loads, on the UI thread, so the
+    ' worker threads that first show their panel (GetLrc, DownLoadYpImg) do not own them.
+    <Fact>
+    Public Sub FShowLoad_MakesPanelControlsOnUiThread()
+        NewProgramDir()
+        Using w As New FShow
+            w.Show()
+            w.Timer1.Enabled = False
+            Assert.False(w.Panel1.Visible)
+            Assert.All({w.nuDown1, w.nuDown2, w.nuDown3, w.LabYp}, Sub(c) Assert.True(c.IsHandleCreated AndAlso Not c.InvokeRequired))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub SeekEnd_RestoresListsMenusAndProgress()
         NewProgramDir()

@@ -73,10 +73,6 @@ Public Class PlayerTests
         NewProgramDir()
         curMusic.name = "song"
         Directory.CreateDirectory((DirPath & "work\song").Replace("\", "/"))
-        Using b As New Bitmap(40, 30), g As Graphics = Graphics.FromImage(b)
-            g.Clear(Color.Blue)
-            b.Save((DirPath & "work\song\1.jpg").Replace("\", "/"), Imaging.ImageFormat.Jpeg)
-        End Using
         Dim f As FPlay = FPlay.Itself ' its player stand-in provides the desktop's Wallpaper value
         Dim wall As String = CStr(Registry.CurrentUser.OpenSubKey("Control Panel\Desktop").GetValue("Wallpaper"))
         If File.Exists(wall) Then File.Delete(wall)
@@ -86,7 +82,11 @@ Public Class PlayerTests
         Assert.True(f.mnuBjZm.Enabled)
         f.MPlayer.Ctlcontrols.stop()
         WaitFor(Function() playState = WMPPlayState.wmppsStopped)
-        musicImgJs = 2
+        Using b As New Bitmap(40, 30), g As Graphics = Graphics.FromImage(b)
+            g.Clear(Color.Blue)
+            b.Save((DirPath & "work\song\1.jpg").Replace("\", "/"), Imaging.ImageFormat.Jpeg)
+        End Using
+        musicImgJs = 2 ' the picture shown last
         f.mnuBjZm.PerformClick()
         Using b As New Bitmap(New MemoryStream(File.ReadAllBytes(wall)))
             Assert.Equal(New Size(40, 30), b.Size)

@@ -76,6 +76,7 @@ Public Class ShowTests
         Assert.Equal({"NEW"}, arrlrcGc)
         f.mnuSeekGc.PerformClick()
         Assert.True(FImg.Visible AndAlso FImg.Text = "搜索网络歌词")
+        Assert.True(WaitFor(Function() Not CBool(GetType(ImgBrows).GetField("seeking", NP).GetValue(FImg)), 30)) ' its search puts this song's lyrics back
         FImg.Close()
     End Sub
 
