@@ -66,6 +66,7 @@ Public Class CatalogueTests
     <Fact>
     Public Sub SiteLyricsAndSheet_OffsetAndSheetControlsWork()
         Dim f As FPlay = Online(), s As FShow = FShow.Itself
+        blnDmtms = True ' FShow draws the lyrics (多媒体模式, as the config starts it)
         Pick(f.ListL11, "流行歌曲") : Pick(f.ListL21, "华语流行") : Pick(f.ListL31, "中文金曲")
         ClickCell(f.DataGridView1, 0, 1) ' 春天的雨
         Assert.True(WaitFor(Function() arrlrcGc IsNot Nothing AndAlso s.LabYp.Enabled AndAlso playState = WMPPlayState.wmppsPlaying, 30))
