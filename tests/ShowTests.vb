@@ -127,13 +127,13 @@ Public Class ShowTests
     ' Job 17: a Chinese lyric word picks the particles, under 宋体, the lyric font of a Chinese song name.
     <Fact>
     Public Sub Particles_PickedByAChineseLyricWord()
-        Dim d As String = NewSong()
-        GetType(FShow).GetField("partName", NP).SetValue(FShow.Itself, Nothing)
+        Dim d As String = NewSong(), part As FieldInfo = GetType(FShow).GetField("partName", NP)
+        part.SetValue(FShow.Itself, Nothing)
         Directory.CreateDirectory(d & "work\晚歌")
         File.WriteAllLines(d & "work\晚歌\晚歌.lrc", {"[00:00]一二", "[00:01]三四", "[00:02]你说雨停了就回家", "[00:30]五六", "[00:40]七八", "[00:50]九十"}, Text.Encoding.GetEncoding("GB2312"))
         PlayerTests.WriteWav(d & "晚歌.wav", 60)
         GridSelectEnd(d & "晚歌.wav", "本地音乐")
-        Assert.True(WaitFor(Function() CStr(GetType(FShow).GetField("partName", NP).GetValue(FShow.Itself)) = "rain", 15))
+        Assert.True(WaitFor(Function() CStr(part.GetValue(FShow.Itself)) = "rain", 15))
     End Sub
 
     <Fact>
