@@ -575,6 +575,7 @@ L0:
                     Continue For
                 End If
 
+                If Left(strLine1, 1) = "<" AndAlso InStr(strLine1, ">") > 2 Then strLine1 = "{" & Replace(Mid(strLine1, 2), ">", "}", 1, 1) ' beats kept by GetLrc as <beats>
                 Dim strTemp As String = "[" & strLine2 & "]" & strLine1
                 writer.WriteLine(strTemp)
             Next j

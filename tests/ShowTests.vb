@@ -82,7 +82,7 @@ Public Class ShowTests
 
     <Fact>
     Public Sub EditLineTimes_StampsPosition_SavedOnClose()
-        Dim d As String = NewSong(Lrc), f As FPlay = FPlay.Itself, g As DataGridView = f.DataGridView2
+        Dim d As String = NewSong(Lrc.Replace("]REMI", "]{1311}REMI")), f As FPlay = FPlay.Itself, g As DataGridView = f.DataGridView2
         PlaySong()
         f.mnuBjhx.PerformClick()
         Assert.Equal("00:02", g.Rows(1).Cells(0).Value) ' 1.5 s
@@ -94,8 +94,9 @@ Public Class ShowTests
         Assert.Equal("00:07", g.Rows(1).Cells(0).Value)
         Answer(DialogResult.Yes)
         f.mnuGbgcpj.PerformClick()
-        Assert.Contains("[00:07]REMI", File.ReadAllText(d & "work\song\song.lrc"))
-        Assert.Equal(7.0F, arrLrcHx(Array.IndexOf(arrlrcGc, "REMI"))) ' reloaded
+        Assert.Contains("[00:07]{1311}REMI", File.ReadAllText(d & "work\song\song.lrc"))
+        Assert.Equal(7.0F, arrLrcHx(Array.IndexOf(arrlrcGc, "<1311>REMI"))) ' reloaded
+        Assert.Equal("1311", arrLrcZx(Array.IndexOf(arrlrcGc, "<1311>REMI")).zxc) ' with its beats
     End Sub
 
     <Fact>

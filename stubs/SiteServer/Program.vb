@@ -95,7 +95,7 @@ Module Program
                     status = "404 Not Found" : type = "text/plain" : body = Encoding.ASCII.GetBytes(status)
                 End If
                 Dim h() As Byte = Encoding.ASCII.GetBytes("HTTP/1.1 " & status & vbCrLf & "Content-Type: " & type & vbCrLf &
-                    "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
+                    "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & "Proxy-Connection: close" & vbCrLf & vbCrLf)
                 s.Write(h, 0, h.Length)
                 If req(0) <> "HEAD" Then s.Write(body, 0, body.Length)
             Catch ex As Exception
