@@ -6,8 +6,7 @@ Public Class CatalogueTests
 
     ' Stopped and offline again, and the player window gone, for other test classes.
     Public Sub Dispose() Implements IDisposable.Dispose
-        FPlay.Itself.MPlayer.Ctlcontrols.stop()
-        WaitFor(Function() playState <> WMPPlayState.wmppsPlaying, 2)
+        StopPlayer()
         netLinkPing = False : SeekRun = False
         FPlay.Itself.Dispose()
     End Sub

@@ -16,8 +16,7 @@ Public Class LocalMusicTests
 
     ' No song playing and no player window left for the next test class.
     Public Sub Dispose() Implements IDisposable.Dispose
-        FPlay.Itself.MPlayer.Ctlcontrols.stop()
-        WaitFor(Function() playState <> WMPLib.WMPPlayState.wmppsPlaying, 2)
+        StopPlayer()
         FPlay.Itself.Dispose()
     End Sub
 

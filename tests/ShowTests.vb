@@ -25,8 +25,7 @@ Public Class ShowTests
 
     ' The player stopped after each test, so no song plays on into the next.
     Public Sub Dispose() Implements IDisposable.Dispose
-        FPlay.Itself.MPlayer.Ctlcontrols.stop()
-        WaitFor(Function() playState <> wmppsPlaying)
+        StopPlayer()
         netLinkPing = False : collZpName.Clear() : FPlay.Itself.mnuZpbj.Checked = False
     End Sub
 

@@ -54,6 +54,12 @@ Public Module TestEnv
         t.Start()
     End Sub
 
+    ' The song stopped, so none plays on into the next test.
+    Public Sub StopPlayer()
+        FPlay.Itself.MPlayer.Ctlcontrols.stop()
+        WaitFor(Function() playState <> WMPLib.WMPPlayState.wmppsPlaying, 2)
+    End Sub
+
     ' What the UI raises: a label's Click, a grid's CellClick, a mouse press.
     Public Sub Raise(ByVal c As Control, ByVal name As String, ByVal e As EventArgs)
         c.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(c, {e})
