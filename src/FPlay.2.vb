@@ -277,7 +277,7 @@ Partial Public Class FPlay
 
         '动态设置三个列表的高度范围
         ListBox4.Height = Panel2.Height - ListL11.Height - ListL21.Height + 5
-        ListBox4.Top = ListL31.Top
+        ListBox4.Top = ListL21.Top + ListL21.Height
 
 
         ListBox4.Visible = True
@@ -611,7 +611,11 @@ Partial Public Class FPlay
 
 
             Dim Filedlog As New FolderBrowserDialog
-            Filedlog.ShowDialog()
+            ' Cancel loads nothing and leaves the current list.
+            If Filedlog.ShowDialog() <> DialogResult.OK Then
+                If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
+                Exit Sub
+            End If
 
             '保存路径
             Dim str As String

@@ -152,9 +152,9 @@ Partial Public Class FPlay
             strT2 = str4(d1)
             ' Lines that are a single ideographic space (U+3000) are skipped.
             If strT2 <> ChrW(12288) Then
-                ' Kept lines stay at their source index, and the trim below keeps the first intno
+                ' Kept lines are packed at the front, and the trim below keeps the first intno
                 ' slots. With intno = 0 the array becomes empty.
-                arrAllMusic(d1) = str4(d1)
+                arrAllMusic(intno) = str4(d1)
                 intno = intno + 1
             End If
         Next
@@ -236,7 +236,7 @@ Partial Public Class FPlay
     End Sub
 
     Private Sub DataGridView1_CellMouseEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellMouseEnter
-        ' This assumes ListL11 has a selection.
+        If ListL11.SelectedIndex = -1 Then Exit Sub
         Dim a4value As String = ListL11.Items(ListL11.SelectedIndex)
         If a4value = "音乐搜索" Then Exit Sub
         If arrCurMusic Is Nothing Then Exit Sub
@@ -279,7 +279,7 @@ Partial Public Class FPlay
                         stra += "</head>" & vbCrLf
                         stra += "<body bgcolor=""#B0C4DE"">" & vbCrLf
                         stra += "<p><font size=""2"">音乐简介</font></p>" & vbCrLf
-                        stra += "<p><font size=""2"">" & strGs & "</font></p>" & vbCrLf
+                        stra += "<p><font size=""2"">" & System.Web.HttpUtility.HtmlEncode(strGs) & "</font></p>" & vbCrLf
                         stra += "</body>" & vbCrLf & "</html>"
                         sw.WriteLine(stra)
                         sw.Close()
@@ -292,6 +292,7 @@ Partial Public Class FPlay
     End Sub
 
     Private Sub DataGridView1_CellMouseLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellMouseLeave
+        If ListL11.SelectedIndex = -1 Then Exit Sub
         Dim a4value As String = ListL11.Items(ListL11.SelectedIndex)
         If a4value = "音乐搜索" Then Exit Sub
         If blnReg Then
@@ -460,13 +461,13 @@ Partial Public Class FPlay
             ' changes here.
             selMusicList.Clear()
             DrawSpaceGrid(4)
-            ReDim arrCurMusic(intRows - 1)
+            ReDim arrCurMusic(UBound(arrAllMusic))
             If a3 = "*" Then
                 arrCurMusic = arrAllMusic.Clone
             Else
                 Dim intC1 As Int16 = 0
                 Dim x1 As Integer
-                For x1 = 0 To intRows * 2 - 1
+                For x1 = 0 To UBound(arrAllMusic)
                     If x1 <= UBound(arrAllMusic) Then
                         strT1 = arrAllMusic(x1)
                         intC1 = InStrRev(strT1, "\")

@@ -416,7 +416,7 @@ Partial Public Class FPlay
   
     Private Sub Txt2htmToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Txt2htmToolStripMenuItem.Click
         Dim fld As New FolderBrowserDialog
-        fld.ShowDialog()
+        If fld.ShowDialog() <> DialogResult.OK Then Exit Sub
         ' This local DirPath hides the form-level DirPath within this method.
         Dim DirPath As String = fld.SelectedPath + "\"
 

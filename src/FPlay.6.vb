@@ -110,11 +110,11 @@ Partial Public Class FPlay
                 End If
 
                 ' The time is shifted by the offset in nuDown3. For example, Bs = 125.4 gives
-                ' minutes 125 \ 60 = 2 and seconds CInt(5.4) = 5, shown as "02:05".
+                ' minutes 125 \ 60 = 2 and seconds 125 Mod 60 = 5, shown as "02:05".
                 Bs = arrLrcHx(I / 2) - FShow.Itself.nuDown3.Value
 
                 '第一个参数转换为整数后，不能被转换的情况下会发生异常
-                strSx = Microsoft.VisualBasic.Right("0" & CLng(Bs) \ 60 & "", 2) & ":" & Microsoft.VisualBasic.Right("0" & CInt(Bs Mod 60) & "", 2)
+                strSx = Microsoft.VisualBasic.Right("0" & CLng(Bs) \ 60 & "", 2) & ":" & Microsoft.VisualBasic.Right("0" & CLng(Bs) Mod 60 & "", 2)
                 DataGridView2.Rows(I).Cells(0).Value = strSx
 
                 ' The comparison is case-sensitive. If the line ends in a lowercase Latin letter,
@@ -202,7 +202,7 @@ Partial Public Class FPlay
             DataGridView2.Rows.Add()
             Bs = arrLrcHx(I) - FShow.Itself.nuDown3.Value
             '第一个参数转换为整数后，不能被转换的情况下会发生异常
-            strC = Microsoft.VisualBasic.Right("0" & CLng(Bs) \ 60 & "", 2) & ":" & Microsoft.VisualBasic.Right("0" & CInt(Bs Mod 60) & "", 2)
+            strC = Microsoft.VisualBasic.Right("0" & CLng(Bs) \ 60 & "", 2) & ":" & Microsoft.VisualBasic.Right("0" & CLng(Bs) Mod 60 & "", 2)
             DataGridView2.Rows(J).Cells(0).Value = strC
 
             DataGridView2.Rows(J).Cells(1).Value = arrlrcGc(I)
@@ -444,9 +444,9 @@ Partial Public Class FPlay
 
         If IO.File.Exists(strMu) Then
 
-            ' The favourite is named after curMusic.name, not the selected file. An existing
-            ' favourite is never overwritten.
-            Dim strMusicYc As String = DirPath & "favorite\" & curMusic.name & ".zlp"
+            ' The favourite is named after the selected file. An existing favourite is never
+            ' overwritten.
+            Dim strMusicYc As String = DirPath & "favorite\" & New oFile(strMu).FileName & ".zlp"
 
             Try
                 If IO.File.Exists(strMusicYc) Then

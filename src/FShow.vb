@@ -630,7 +630,7 @@ Public Class FShow
                     ' Advances to the next numbered picture. With 5 .jpg files the counter runs
                     ' 1..5, then wraps to 0.
                     musicImgJs += 1
-                    If musicImgJs > IO.Directory.GetFiles(DirPath & "work\" & curMusic.name, "*.jpg").Length Then musicImgJs = 0
+                    If Not IO.Directory.Exists(DirPath & "work\" & curMusic.name) OrElse musicImgJs > IO.Directory.GetFiles(DirPath & "work\" & curMusic.name, "*.jpg").Length Then musicImgJs = 0
                 End If
                 ' Reset on every frame because cases 17–20, 24, 35 and 38 overwrite r2 as their
                 ' destination rectangle. The black clear shows wherever a case leaves the frame
@@ -2140,9 +2140,11 @@ Public Class FShow
                 ' Checked before Render, so leaving here ends the worker without drawing the
                 ' frame.
                 If Not blnShow Then Exit Sub
-                ' A new Graphics is made from the form for each frame. CreateGraphics is one of
-                ' the Control members that can be called off the UI thread.
-                myBuffer.Render(displayObj.CreateGraphics())
+                ' A new Graphics is made from the form for each frame and released after it.
+                ' CreateGraphics is one of the Control members that can be called off the UI thread.
+                Using gShow As Graphics = displayObj.CreateGraphics()
+                    myBuffer.Render(gShow)
+                End Using
             End If
 
             ' Runs on every pass, including idle ones, so the loop never spins. In multimedia mode

@@ -799,9 +799,9 @@ Module ModSub
                 For tempInd = 0 To lyyy.Count - 1
                     writer.WriteLine(lyyy(tempInd))
                 Next tempInd
-            Else
-                writer.WriteLine("1," & curMusic.name)
             End If
+            ' reVal is set only when the song's line was found and counted above.
+            If reVal = Nothing Then writer.WriteLine("1," & curMusic.name)
 
             writer.Close()
 
@@ -933,7 +933,7 @@ Module ModSub
                             FPlay.Itself.ListT1.SelectedIndex = 0
                             FPlay.Itself.ListT1.Enabled = True
                             SeekEnd(True, False)
-                        Else
+                        ElseIf collMusicMainLinkJs <= collMusicMainLink.Count Then
                             sender.Navigate(collMusicMainLink(collMusicMainLinkJs))
                             If playState <> WMPLib.WMPPlayState.wmppsPlaying Then
                                 ErrShow("正在另取第 " & collMusicMainLinkJs.ToString & " 个页面查找！")
@@ -1312,6 +1312,7 @@ Module ModSub
             While (readLen > 0)
                 If blnPlayStart <> True Then
                     Try
+                        myWriteStream.Close()
                         System.IO.File.Delete(ExtFileName)
                         Exit While
                     Catch mExcept As Exception
@@ -1432,7 +1433,7 @@ Module ModSub
         Dim linkText As String
         Dim ShStep As Int16
         Dim deepNum10 As Int16
-        Dim shpos, shPos1 As Int16
+        Dim shpos, shPos1 As Integer
         Dim catchMexpress As Exception, ShEXp4 As Exception
         Dim NextMusicWebDoc As String
         Dim ddh3 As String

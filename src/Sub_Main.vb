@@ -170,7 +170,7 @@ Module Sub_Main
         End If
 
         Dim dataPath As String = DirPath & "data\"
-        If Not Directory.Exists(dataPath) Then
+        If Not File.Exists(dataPath & "config.xml") Then
             MsgBox("检测到有新数据需要更新,请耐心等候！", MsgBoxStyle.OkOnly)
             Try
                 Directory.CreateDirectory(dataPath)

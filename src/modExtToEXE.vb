@@ -13,7 +13,7 @@ Public Sub regMyExeFile(ByVal EXEPath As String, ByVal IcoPath As String, ByVal 
         With My.Computer.Registry.ClassesRoot
             .CreateSubKey("." & Ext).SetValue("", Ext & "file", RegistryValueKind.String)
             .CreateSubKey(Ext & "file").CreateSubKey("DefaultIcon").SetValue("", IcoPath, RegistryValueKind.String)
-            .OpenSubKey(Ext & "file", True).CreateSubKey("shell").CreateSubKey("open").CreateSubKey("command").SetValue("", EXEPath & "  %1", RegistryValueKind.String)
+            .OpenSubKey(Ext & "file", True).CreateSubKey("shell").CreateSubKey("open").CreateSubKey("command").SetValue("", """" & EXEPath & """ ""%1""", RegistryValueKind.String)
         End With
     Else
         With My.Computer.Registry.ClassesRoot

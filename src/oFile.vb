@@ -50,9 +50,8 @@ Public Class oFile
         strs = Split(thisFullFileName, "\")
         strFileNameAndExten = strs(strs.Length - 1)
         strFileAndExtens = Split(strFileNameAndExten, ".")
-        ' A file name with no dot has no second piece here, so this throws
-        ' IndexOutOfRangeException.
-        m_Exten = strFileAndExtens(1)
+        ' The extension is the piece after the last dot; a file name with no dot has none.
+        m_Exten = If(strFileAndExtens.Length > 1, strFileAndExtens(strFileAndExtens.Length - 1), "")
         m_FileName = Replace(strFileNameAndExten, "." & m_Exten, "")
         m_Path = Replace(thisFullFileName, "\" & strFileNameAndExten, "")
     End Sub

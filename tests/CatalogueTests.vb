@@ -48,6 +48,9 @@ Public Class CatalogueTests
         Pick(f.ListL11, "流行歌曲") : Pick(f.ListL21, "华语流行") : Pick(f.ListL31, "中文金曲")
         Assert.Equal("记录总数：2", Msg(f))
         Assert.Equal({"春天的雨", "月光小路"}, {f.DataGridView1.Rows(0).Cells(1).Value, f.DataGridView1.Rows(0).Cells(3).Value})
+        arrCurMusic(0) = "春天的雨-林晓雨|节奏布鲁斯 R&B <慢板>"
+        Raise(f.DataGridView1, "OnCellMouseEnter", New DataGridViewCellEventArgs(1, 0)) ' hovering shows the intro
+        Assert.Contains("节奏布鲁斯 R&amp;B &lt;慢板&gt;", File.ReadAllText(DirPath & "temp.htm"))
         ClickCell(f.DataGridView1, 0, 1)
         Assert.Equal({"1", "B"}, Items(f.ListT1))
         Assert.Equal({"任意歌手", "林晓雨"}, Items(f.ListBox4))
@@ -58,6 +61,8 @@ Public Class CatalogueTests
         Assert.Equal("林晓雨", curMusic.gsname)
         Assert.StartsWith("华语女歌手", curMusic.gsjj) ' the artor row read after the search
         Assert.Equal(MYNET & "music/春天的雨.wma", f.MPlayer.URL)
+        Pick(f.ListL11, "纯音乐") : Pick(f.ListL21, "轻音乐") ' no third list: the links right under the second
+        Assert.Equal(f.ListL21.Bottom, f.ListBox4.Top)
     End Sub
 
     ' Jobs 13, 21 online: after a song's lyrics and sheet came from the site, FShow's offset and sheet
@@ -116,6 +121,9 @@ Public Class CatalogueTests
         Assert.Equal("彩虹桥", f.DataGridView1.Rows(0).Cells(3).Value)
         Pick(f.ListT2, "*")
         Assert.Equal(45, arrCurMusic.Length)
+        arrAllMusic = Enumerable.Range(1, 41).Select(Function(i) "春" & i).ToArray() ' 41, every one under C
+        Pick(f.ListT2, "C")
+        Assert.Equal(arrAllMusic, arrCurMusic)
         Pick(f.ListL11, "歌手") : Pick(f.ListL21, "华语歌手") : Pick(f.ListT2, "C")
         Assert.Equal({"陈远航"}, Items(f.ListL31))
     End Sub

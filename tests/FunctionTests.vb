@@ -75,6 +75,22 @@ Public Class FunctionTests
     End Sub
 
     <Fact>
+    Public Sub ReClickNum_CountsPlayedSong_AddsNewOne()
+        Dim lst As String = NewProgramDir() & "music\musicList.txt", gb = Text.Encoding.GetEncoding("gb2312")
+        File.WriteAllText(lst, "2,月光小路" & vbCrLf, gb)
+        curMusic.name = "春天的雨" : ReClickNum()
+        curMusic.name = "月光小路" : ReClickNum()
+        Assert.Equal({"3,月光小路", "1,春天的雨"}, File.ReadAllLines(lst, gb))
+    End Sub
+
+    <Fact>
+    Public Sub OFile_SplitsAtLastDot()
+        Dim f As New oFile("C:\mv\a.b.mp3")
+        Assert.Equal({"C:\mv", "a.b", "mp3"}, {f.Path, f.FileName, f.Exten})
+        Assert.Equal({"readme", ""}, {New oFile("C:\readme").FileName, New oFile("C:\readme").Exten})
+    End Sub
+
+    <Fact>
     Public Sub Hz2Py_Initials()
         Assert.Equal("ZGADY", String.Concat(Hz2Py("中"), Hz2Py("国"), Hz2Py("爱"), Hz2Py("邓"), Hz2Py("月")))
         Assert.Equal("M", Hz2Py("m"))

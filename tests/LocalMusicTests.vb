@@ -142,6 +142,8 @@ Public Class LocalMusicTests
             Answer(DialogResult.OK, Sub(dlg) CType(dlg, FolderBrowserDialog).SelectedPath = Path.GetFullPath(DirPath & dir))
             Pick(f.ListL31, 1)
             If dir = "m" Then Assert.Equal({"a.mp3", "b.WAV", "c.mid", "d.wma", "e.zlp"}, Names(f, 3).Where(Function(s) s IsNot Nothing).OrderBy(Function(s) s))
+            If dir = "m" Then Answer(DialogResult.Cancel) : Pick(f.ListL31, 1) ' cancelled: the list stays
+            If dir = "m" Then Assert.Equal(5, Names(f, 3).Count(Function(s) s IsNot Nothing))
         Next
         Assert.Equal("目标位置无音频文件！", f.Controls("labMsg").Text)
     End Sub
@@ -163,12 +165,16 @@ Public Class LocalMusicTests
     <Fact>
     Public Sub Favourites_AddFromPlayedMusic_ThenRemove()
         Dim f As FPlay = Open()
-        MakeZlp(DirPath & "music\a.zlp", "a")
+        MakeZlp(DirPath & "music\a.zlp", "a") : MakeZlp(DirPath & "music\b.zlp", "b", 1)
         Pick(f.ListL21, 1)
         Click(f, 0, 1)
         RightClick(f)
         f.cmuScyy.PerformClick()
         Assert.Equal(File.ReadAllBytes(DirPath & "music\a.zlp"), File.ReadAllBytes(DirPath & "favorite\a.zlp"))
+        f.DataGridView1.CurrentCell = f.DataGridView1.Rows(0).Cells(3) ' b chosen while a plays
+        f.cmuScyy.PerformClick()
+        Assert.Equal(File.ReadAllBytes(DirPath & "music\b.zlp"), File.ReadAllBytes(DirPath & "favorite\b.zlp"))
+        File.Delete(DirPath & "favorite\b.zlp")
         Pick(f.ListL21, 2)
         RightClick(f)
         Assert.False(f.cmuScyy.Enabled)

@@ -81,10 +81,11 @@ Public Class ShowTests
 
     <Fact>
     Public Sub EditLineTimes_StampsPosition_SavedOnClose()
-        Dim d As String = NewSong(Lrc.Replace("]REMI", "]{1311}REMI")), f As FPlay = FPlay.Itself, g As DataGridView = f.DataGridView2
+        Dim d As String = NewSong(Lrc.Replace("]REMI", "]{1311}REMI").Replace("00:40.00", "00:59.60")), f As FPlay = FPlay.Itself, g As DataGridView = f.DataGridView2
         PlaySong()
         f.mnuBjhx.PerformClick()
         Assert.Equal("00:02", g.Rows(1).Cells(0).Value) ' 1.5 s
+        Assert.Equal("01:00", g.Rows(4).Cells(0).Value) ' 59.6 s
         f.MPlayer.Ctlcontrols.currentPosition = 7
         f.MPlayer.Ctlcontrols.play()
         Assert.True(WaitFor(Function() playState = wmppsPlaying))
@@ -100,9 +101,10 @@ Public Class ShowTests
 
     <Fact>
     Public Sub EditBeats_1To7_SavedAsTimeBeatsText()
-        Dim d As String = NewSong(Lrc), f As FPlay = FPlay.Itself, g As DataGridView = f.DataGridView2
+        Dim d As String = NewSong(Lrc.Replace("00:40.00", "00:59.60")), f As FPlay = FPlay.Itself, g As DataGridView = f.DataGridView2
         PlaySong()
         f.mnuBjzx.PerformClick()
+        Assert.Equal("01:00", g.Rows(8).Cells(0).Value) ' LA at 59.6 s
         For Each v As String In {"9", "0", "3"} ' typed over the beat of E, then leaving the cell
             g.CurrentCell = g.Rows(3).Cells(2)
             g.BeginEdit(True)
@@ -162,8 +164,10 @@ Public Class ShowTests
         Answer(DialogResult.OK, Sub(dlg) CType(dlg, FolderBrowserDialog).SelectedPath = d & "photos")
         f.mnuZpbj.PerformClick()
         Assert.True(f.mnuZpbj.Checked)
+        Directory.Delete(d & "work\song") ' a local song has no work folder
         PlaySong()
         Assert.True(WaitFor(Function() Shows(c), 60))
+        Assert.True(FShow.Itself.BackgroundWorker2.IsBusy)
     End Sub
 
     <Fact>

@@ -26,6 +26,7 @@ Public Class StartTests
         Assert.Equal(300, ImgMaxSize)
         Assert.Equal("True", ReadXml(d & "data\config.xml", "文件关联", "title"))
         Assert.Equal("zlpfile", Registry.ClassesRoot.OpenSubKey(".zlp").GetValue(""))
+        Assert.Equal("""" & d & "AutoMV.exe"" ""%1""", Registry.ClassesRoot.OpenSubKey("zlpfile\shell\open\command").GetValue(""))
         ModifyXml(d & "data\config.xml", "视窗置前", "title", "True")
         StartForms()
         Assert.True(FShow.Itself.TopMost)
