@@ -62,7 +62,7 @@ Public Class CatalogueTests
         Assert.StartsWith("华语女歌手", curMusic.gsjj) ' the artor row read after the search
         Assert.Equal(MYNET & "music/春天的雨.wma", f.MPlayer.URL)
         Pick(f.ListL11, "纯音乐") : Pick(f.ListL21, "轻音乐") ' no third list: the links right under the second
-        Assert.Equal(f.ListL21.Bottom, f.ListBox4.Top)
+        Assert.InRange(f.ListBox4.Top, f.ListL21.Bottom, f.ListL21.Bottom + 19) ' whole rows of ListL21 shown
     End Sub
 
     ' Jobs 13, 21 online: after a song's lyrics and sheet came from the site, FShow's offset and sheet
@@ -121,7 +121,7 @@ Public Class CatalogueTests
         Assert.Equal("彩虹桥", f.DataGridView1.Rows(0).Cells(3).Value)
         Pick(f.ListT2, "*")
         Assert.Equal(45, arrCurMusic.Length)
-        arrAllMusic = Enumerable.Range(1, 41).Select(Function(i) "春" & i).ToArray() ' 41, every one under C
+        arrAllMusic = Enumerable.Range(1, 45).Select(Function(i) "春" & i).ToArray() ' 45, every one under C
         Pick(f.ListT2, "C")
         Assert.Equal(arrAllMusic, arrCurMusic)
         Pick(f.ListL11, "歌手") : Pick(f.ListL21, "华语歌手") : Pick(f.ListT2, "C")

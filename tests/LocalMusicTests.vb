@@ -167,11 +167,12 @@ Public Class LocalMusicTests
         Dim f As FPlay = Open()
         MakeZlp(DirPath & "music\a.zlp", "a") : MakeZlp(DirPath & "music\b.zlp", "b", 1)
         Pick(f.ListL21, 1)
-        Click(f, 0, 1)
+        Dim ia As Integer = Array.FindIndex(arrCurMusic, Function(s) s.EndsWith("a.zlp"))
+        Click(f, 0, 1 + 2 * ia)
         RightClick(f)
         f.cmuScyy.PerformClick()
         Assert.Equal(File.ReadAllBytes(DirPath & "music\a.zlp"), File.ReadAllBytes(DirPath & "favorite\a.zlp"))
-        f.DataGridView1.CurrentCell = f.DataGridView1.Rows(0).Cells(3) ' b chosen while a plays
+        f.DataGridView1.CurrentCell = f.DataGridView1.Rows(0).Cells(3 - 2 * ia) ' b chosen while a plays
         f.cmuScyy.PerformClick()
         Assert.Equal(File.ReadAllBytes(DirPath & "music\b.zlp"), File.ReadAllBytes(DirPath & "favorite\b.zlp"))
         File.Delete(DirPath & "favorite\b.zlp")
