@@ -242,10 +242,10 @@ Partial Public Class FPlay
                 Exit For
             End If
         Next
-        ' CLng rounds to the nearest whole gigabyte, so 1.4 GB becomes 1 and warns, while 1.6 GB
-        ' becomes 2 and does not.
-        totalBytes = CLng(totalBytes / (1024 * 1024 * 1024))
-        If totalBytes <= 1 Then
+        ' Integer division drops the fraction, so 0.9 GB becomes 0 and warns, while 1.4 GB
+        ' becomes 1 and does not.
+        totalBytes = totalBytes \ (1024 * 1024 * 1024)
+        If totalBytes < 1 Then
             If FPlay.Itself.mnuSczq.Checked Then
                 FShow.Itself.TopMost = False
             End If
@@ -457,7 +457,9 @@ Partial Public Class FPlay
         ' DrawItem can arrive with Index -1 when there is no item to draw, and indexing texts with
         ' it would fail.
         If e.Index >= 0 Then
-            e.Graphics.DrawString(texts(e.Index), New Font("宋体", 9), New SolidBrush(If(colors(e.Index) Is Nothing, myBrushes, CType(colors(e.Index), Color))), rectBound)
+            Using itemFont As New Font("宋体", 9), itemBrush As New SolidBrush(If(colors(e.Index) Is Nothing, myBrushes, CType(colors(e.Index), Color)))
+                e.Graphics.DrawString(texts(e.Index), itemFont, itemBrush, rectBound)
+            End Using
         End If
         Return
 
