@@ -68,10 +68,12 @@ Partial Public Class FPlay
 
         If e.Index >= 0 Then
 
-            e.Graphics.DrawString(CType(strListItemText(e.Index), String),
-                New System.Drawing.Font("宋体", 9),
-                New System.Drawing.SolidBrush(arbItemColor(e.Index)),
-                CType(rectItemBounds, System.Drawing.RectangleF))
+            Using itemFont As New System.Drawing.Font("宋体", 9), itemBrush As New System.Drawing.SolidBrush(arbItemColor(e.Index))
+                e.Graphics.DrawString(CType(strListItemText(e.Index), String),
+                    itemFont,
+                    itemBrush,
+                    CType(rectItemBounds, System.Drawing.RectangleF), sfmtTextFormat)
+            End Using
 
 
         End If
@@ -122,10 +124,12 @@ Partial Public Class FPlay
 
         If e.Index >= 0 Then
 
-            e.Graphics.DrawString(CType(strListItemText(e.Index), String),
-                New System.Drawing.Font("宋体", 9),
-                New System.Drawing.SolidBrush(arbItemColor(e.Index)),
-                CType(rectItemBounds, System.Drawing.RectangleF))
+            Using itemFont As New System.Drawing.Font("宋体", 9), itemBrush As New System.Drawing.SolidBrush(arbItemColor(e.Index))
+                e.Graphics.DrawString(CType(strListItemText(e.Index), String),
+                    itemFont,
+                    itemBrush,
+                    CType(rectItemBounds, System.Drawing.RectangleF), sfmtTextFormat)
+            End Using
 
 
         End If
@@ -136,10 +140,12 @@ Partial Public Class FPlay
             ' swallows it. The "更多..." entry is drawn a second time in red over the black text.
             If strListItemText(e.Index) = "更多..." Then
 
-                e.Graphics.DrawString(CType(strListItemText(e.Index), String),
-                    New System.Drawing.Font("宋体", 9),
-                    New System.Drawing.SolidBrush(Color.Red),
-                    CType(rectItemBounds, System.Drawing.RectangleF))
+                Using itemFont As New System.Drawing.Font("宋体", 9), itemBrush As New System.Drawing.SolidBrush(Color.Red)
+                    e.Graphics.DrawString(CType(strListItemText(e.Index), String),
+                        itemFont,
+                        itemBrush,
+                        CType(rectItemBounds, System.Drawing.RectangleF), sfmtTextFormat)
+                End Using
 
             End If
 
@@ -205,10 +211,12 @@ Partial Public Class FPlay
 
         If e.Index >= 0 Then
 
-            e.Graphics.DrawString(CType(strListItemText(e.Index), String),
-                New System.Drawing.Font("宋体", 9),
-                New System.Drawing.SolidBrush(arbItemColor(e.Index)),
-                CType(rectItemBounds, System.Drawing.RectangleF))
+            Using itemFont As New System.Drawing.Font("宋体", 9), itemBrush As New System.Drawing.SolidBrush(arbItemColor(e.Index))
+                e.Graphics.DrawString(CType(strListItemText(e.Index), String),
+                    itemFont,
+                    itemBrush,
+                    CType(rectItemBounds, System.Drawing.RectangleF), sfmtTextFormat)
+            End Using
 
 
         End If
@@ -218,10 +226,12 @@ Partial Public Class FPlay
             ' Same red redraw for the "-------" marker entry; a -1 index is absorbed by the Try.
             If strListItemText(e.Index) = "-------" Then
 
-                e.Graphics.DrawString(CType(strListItemText(e.Index), String),
-                    New System.Drawing.Font("宋体", 9),
-                    New System.Drawing.SolidBrush(Color.Red),
-                    CType(rectItemBounds, System.Drawing.RectangleF))
+                Using itemFont As New System.Drawing.Font("宋体", 9), itemBrush As New System.Drawing.SolidBrush(Color.Red)
+                    e.Graphics.DrawString(CType(strListItemText(e.Index), String),
+                        itemFont,
+                        itemBrush,
+                        CType(rectItemBounds, System.Drawing.RectangleF), sfmtTextFormat)
+                End Using
 
             End If
 
