@@ -551,7 +551,7 @@ Partial Public Class FPlay
 
         If textValue = "选择文件" Then
             ' FShow is lowered while a dialog is open so it cannot cover the dialog. It is set
-            ' TopMost again after loading.
+            ' TopMost again after loading, or when nothing is loaded.
             If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = False
 
             Dim MyFlsl As OpenFileDialog = New OpenFileDialog
@@ -576,11 +576,13 @@ Partial Public Class FPlay
                     Exit Sub
                 End If
             Else
+                If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
                 Exit Sub
             End If
             ' A .rm selection ends here without loading anything. The check looks at FileName
             ' only.
             If LCase(Strings.Right(str, 3)) = ".rm" Then
+                If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
                 Exit Sub
             End If
 

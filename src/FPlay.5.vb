@@ -307,8 +307,8 @@ Partial Public Class FPlay
                 Catch ex As Exception
                     ModControl.ErrShow(ex.ToString())
                 End Try
-                If Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
             End If
+            If Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
         End If
     End Sub
 
@@ -502,8 +502,8 @@ Partial Public Class FPlay
                 Catch ex As Exception
                     MsgBox(ex.ToString(), MsgBoxStyle.Information, "提示")
                 End Try
-                If Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
             End If
+            If Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
         End If
     End Sub
 
