@@ -48,15 +48,15 @@ Partial Public Class FPlay
             Dim wallpic As String =
                 DirPath & "work\" & curMusic.name & "\" & (musicImgJs - 1).ToString & ".jpg"
             If File.Exists(wallpic) Then
-                Dim bm As New Bitmap(wallpic.Replace("\", "/"))
-                ' The slide is saved as BMP over the existing wallpaper file, so the registry
-                ' value does not need to change.
-                bm.Save(wallpath, System.Drawing.Imaging.ImageFormat.Bmp)
-                ' SPI_SETDESKWALLPAPER is 20. Flags 3 are SPIF_UPDATEINIFILE (1) or
-                ' SPIF_SENDCHANGE (2): the setting is persisted and the change is broadcast.
-                SystemParametersInfo(SPI_SETDESKWALLPAPER, 0, wallpath, 3)
-                ' The Bitmap holds the source jpg open until it is disposed.
-                bm.Dispose() : bm = Nothing
+                Using bm As New Bitmap(wallpic.Replace("\", "/"))
+                    ' The slide is saved as BMP over the existing wallpaper file, so the registry
+                    ' value does not need to change.
+                    bm.Save(wallpath, System.Drawing.Imaging.ImageFormat.Bmp)
+                    ' SPI_SETDESKWALLPAPER is 20. Flags 3 are SPIF_UPDATEINIFILE (1) or
+                    ' SPIF_SENDCHANGE (2): the setting is persisted and the change is broadcast.
+                    SystemParametersInfo(SPI_SETDESKWALLPAPER, 0, wallpath, 3)
+                    ' The Bitmap holds the source jpg open until it is disposed.
+                End Using
             Else
                 blnset = False
             End If
@@ -129,17 +129,18 @@ Partial Public Class FPlay
         Dim dirGc As String
         ' Append is False, so an existing file is truncated. Encoding.Default is the system ANSI
         ' code page.
-        Dim objWrite As New StreamWriter(path, False, System.Text.Encoding.Default)
-        If arrlrcGc IsNot Nothing Then
-            ' arrLrcHx and arrlrcGc are parallel arrays. Each line is written as "[" & arrLrcHx(i)
-            ' & "]" & arrlrcGc(i), so arrLrcHx needs at least as many entries as arrlrcGc.
-            For i As Integer = 0 To UBound(arrlrcGc)
-                dirGc = "[" & arrLrcHx(i) & "]" & arrlrcGc(i)
-                objWrite.WriteLine(dirGc)
-            Next
-            objWrite.Close()
-            ErrShow("LRC歌词保存成功！")
-        End If
+        Using objWrite As New StreamWriter(path, False, System.Text.Encoding.Default)
+            If arrlrcGc IsNot Nothing Then
+                ' arrLrcHx and arrlrcGc are parallel arrays. Each line is written as "[" & arrLrcHx(i)
+                ' & "]" & arrlrcGc(i), so arrLrcHx needs at least as many entries as arrlrcGc.
+                For i As Integer = 0 To UBound(arrlrcGc)
+                    dirGc = "[" & arrLrcHx(i) & "]" & arrlrcGc(i)
+                    objWrite.WriteLine(dirGc)
+                Next
+                objWrite.Close()
+                ErrShow("LRC歌词保存成功！")
+            End If
+        End Using
 lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
     End Sub
 
