@@ -314,8 +314,10 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
         Dim FileName As String = ofd.FileName
         ' A cancelled dialog leaves FileName empty, and both checks exit.
         If FileName = "" Then
+            If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
             Exit Sub
         ElseIf FileName = Nothing Then
+            If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
             Exit Sub
         Else
             Dim a1 As String = GetHaxCode(FileName)
@@ -323,6 +325,7 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
             ' The hash is also put on the clipboard for pasting.
             My.Computer.Clipboard.SetText(a1)
         End If
+        If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
 
 
     End Sub
@@ -371,7 +374,11 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
         If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = False
         Dim folderDlg As New FolderBrowserDialog
         Dim fileFolderName As String
-        folderDlg.ShowDialog()
+        If folderDlg.ShowDialog() <> DialogResult.OK Then
+            mnuZpbj.Checked = False
+            If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
+            Exit Sub
+        End If
         fileFolderName = folderDlg.SelectedPath & "\"
         Dim fileFolders As New DirectoryInfo(fileFolderName)
         Dim files() As System.IO.FileInfo = fileFolders.GetFiles()
