@@ -571,8 +571,8 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
         ' parameter takes.
         params.Param(0) = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.Quality,
                                                                65L)
-        ' The result is written beside the source: "C:\p\a.jpg" gives "C:\p\压缩后a.jpg".
-        Dim str As String = pathfile & "压缩后" & filename
+        ' The result is written beside the source: "C:\p\a.png" gives "C:\p\压缩后a.jpg".
+        Dim str As String = pathfile & "压缩后" & IO.Path.ChangeExtension(filename, ".jpg")
         bt.Save(str, Image, params)
         bt.Dispose()
         MsgBox("ok")
