@@ -221,6 +221,7 @@ Partial Public Class FPlay
             Dim strText As String = DataGridView1.Rows(intRow).Cells(intCol).Value
             Dim Font1 As New Font("宋体", 9)
             Dim Size1 As Size = GetWordSize("汉", Font1)
+            Font1.Dispose()
             ' Text width is estimated as the character count times the width of one Chinese glyph,
             ' so 6 characters at width w give 6w. An empty cell gives 0 and never underlines.
             Dim intline As Short = Len(strText) * Size1.Width
