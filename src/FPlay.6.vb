@@ -330,9 +330,9 @@ Partial Public Class FPlay
                 If InStr(strYp, ".gif", CompareMethod.Binary) > 0 Then
 
                     '添加背景底色
-                    BgTu = ModFunction.GetImgForArray(strYp)
-
-                    BgTu = DrawTransImage2(BgTu, 200)
+                    Using BgTuSrc As Bitmap = ModFunction.GetImgForArray(strYp)
+                        BgTu = DrawTransImage2(BgTuSrc, 200)
+                    End Using
 
                     BgTuM = New Bitmap(BgTu.Width, BgTu.Height)
 
@@ -375,12 +375,13 @@ Partial Public Class FPlay
                         g.Dispose()
                         g = Nothing
 
-                        BgTuM = Nothing
+                        BgTuM.Dispose() : BgTuM = Nothing
                         strYp = strYpTp
 
                     Catch ex As Exception
-
+                        g.Dispose() : BgTuM.Dispose()
                     End Try
+                    BgTu.Dispose() : bmpF.Dispose()
                 End If
             End If
 
