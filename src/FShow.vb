@@ -202,14 +202,14 @@ Public Class FShow
             If IO.File.Exists(sFileName) Then
                 Dim bmpYp As Bitmap = GetImgForArray(sFileName)
                 Dim kd As Integer = CInt(nuDown2.Value)
-                ' At 5 the whole sheet is used. Otherwise the bottom kd/5 of its height is kept; a
-                ' 400 px sheet at 3 keeps rows 160–399.
-                If kd = 5 Then
+                ' At 10 the whole sheet is used. Otherwise the bottom kd/10 of its height is kept; a
+                ' 400 px sheet at 4 keeps rows 240–399.
+                If kd = 10 Then
                     ypImg = Nothing
                     bmpYp = DrawTransImage2(bmpYp, CByte(nuDown1.Value))
                     ypImg = CType(bmpYp.Clone, Bitmap)
                 Else
-                    Dim bmpHeight As Integer = CInt(bmpYp.Height * (kd / 5))
+                    Dim bmpHeight As Integer = CInt(bmpYp.Height * (kd / 10))
                     Dim bmpy1 As Integer = bmpYp.Height - bmpHeight
                     Dim dispBitMap As Bitmap = New Bitmap(bmpYp.Width, bmpHeight)
                     Dim gH As Graphics = Graphics.FromImage(dispBitMap)
