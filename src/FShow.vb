@@ -877,6 +877,7 @@ Public Class FShow
                             tlCount += 1
                             If tlCount > tptlsj Then
                                 getNextBackImg = True
+                                r3 = New Rectangle(zh, zy, w0, h0)
                                 Try
                                     ar = (photoImg.Clone(r3, Drawing.Imaging.PixelFormat.DontCare))
                                 Catch e6 As Exception
