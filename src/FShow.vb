@@ -1507,6 +1507,7 @@ Public Class FShow
                                 Dim TXDI As Int16 = 255 - (arrPartImg(i).y - h0 / 2) / (h0 / 2) * 255
                                 Dim myColor As Color = Color.FromArgb(TXDI, 255, 255, 255)
                                 Dim gradualImgColor() As Color = {myColor, Color.FromArgb(10, 200, 200, 200)}
+                                If arrPartImg(1).img IsNot arrPartImg(0).img Then arrPartImg(1).img.Dispose()
                                 arrPartImg(1).img = CType(DrawGradualImage(15, 15, gradualImgColor), Bitmap)
 
                                 myBuffer.Graphics.DrawImage(arrPartImg(1).img, arrPartImg(i).x, arrPartImg(i).y)
