@@ -1742,7 +1742,7 @@ Public Class FShow
                             ElseIf LrcSTR.IndexOfAny(arrLover) >= 0 OrElse InStr(curMusic.name, "心") > 0 Then
                                 partName = "lover"
                                 GetHeartArr(blnPartStart, w0, h0)
-                            ElseIf LrcSTR.IndexOf(New String(arrStar)) >= 0 OrElse InStr(curMusic.name, "星") > 0 Then
+                            ElseIf LrcSTR.IndexOfAny(arrStar) >= 0 OrElse InStr(curMusic.name, "星") > 0 Then
                                 partName = "fire"
                                 GetFireArr(blnPartStart, w0, h0)
                             End If
