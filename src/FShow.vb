@@ -1856,6 +1856,7 @@ Public Class FShow
                                     Case 0
                                         foreImg = My.Resources.月亮之上
                                         fX = 0 - foreImg.Width
+                                        fY = 1
                                     Case 1
                                         foreImg = My.Resources.金发天使
                                     Case 2
