@@ -387,7 +387,7 @@ L0:
 
             shrWord = InStr(strCont, "对不起!请通过本站页面下载LRC歌词!")
 
-            If shrWord > 1 Then
+            If shrWord > 0 Then
 
                 Dim myWeb2 As New WebBrowser
 
