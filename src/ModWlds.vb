@@ -435,11 +435,14 @@ L0:
 
         shrMark = InStr(strScript, "[0")
         If shrMark = 0 Then '即不含歌词
+            FPlay.Itself.Controls.Remove(sender)
+            RemoveHandler CType(sender, WebBrowser).DocumentCompleted, AddressOf Web2_DocumentCompleted
+            sender.Dispose()
             Exit Sub
         End If
 
-        ' Loading the blank page may raise DocumentCompleted again; that page has no "[0", so the
-        ' handler exits at the check above.
+        ' The browser is removed and disposed below with its handler detached, so the blank page
+        ' raises no further DocumentCompleted here.
         sender.Navigate("about:blank") '清除内容
 
         Dim i As Windows.Forms.Control
@@ -448,6 +451,8 @@ L0:
                 Dim MyWeb2 As WebBrowser = i
                 If MyWeb2.Name = "myWeb2" Then
                     FPlay.Itself.Controls.Remove(i)
+                    RemoveHandler MyWeb2.DocumentCompleted, AddressOf Web2_DocumentCompleted
+                    MyWeb2.Dispose()
                     Exit For
                 End If
                 MyWeb2 = Nothing
