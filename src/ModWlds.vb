@@ -543,11 +543,6 @@ L0:
                 gcSq = Nothing
 
                 For i = 1 To FPlay.Itself.DataGridView2.ColumnCount - 1
-                    gcSz = FPlay.Itself.DataGridView2.Rows(j).Cells(i).Value
-                    If gcSz <> Nothing Then
-                        gcXq = gcXq & gcSz
-                    End If
-
                     If j + 1 <= myRowSum Then
                         strLine1 = FPlay.Itself.DataGridView2.Rows(j + 1).Cells(i).Value
                         If strLine1 = Nothing Then
@@ -556,6 +551,11 @@ L0:
                             Exit For
                         End If
                         gcSq = gcSq & strLine1
+                    End If
+
+                    gcSz = FPlay.Itself.DataGridView2.Rows(j).Cells(i).Value
+                    If gcSz <> Nothing Then
+                        gcXq = gcXq & gcSz
                     End If
 
                 Next i
