@@ -1019,7 +1019,7 @@ L0:
 
         ElseIf Sub_Main.curMusic.name.IndexOfAny(arrCn5) >= 0 Then
 
-            shrMark = Int(4 * Rnd()) + 1
+            shrMark = Int(3 * Rnd()) + 1
 
             Select Case shrMark
                 Case 1
