@@ -202,14 +202,14 @@ Public Class FShow
             If IO.File.Exists(sFileName) Then
                 Dim bmpYp As Bitmap = GetImgForArray(sFileName)
                 Dim kd As Integer = CInt(nuDown2.Value)
-                ' At 5 the whole sheet is used. Otherwise the bottom kd/5 of its height is kept; a
-                ' 400 px sheet at 3 keeps rows 160–399.
-                If kd = 5 Then
+                ' At 10 the whole sheet is used. Otherwise the bottom kd/10 of its height is kept; a
+                ' 400 px sheet at 4 keeps rows 240–399.
+                If kd = 10 Then
                     ypImg = Nothing
                     bmpYp = DrawTransImage2(bmpYp, CByte(nuDown1.Value))
                     ypImg = CType(bmpYp.Clone, Bitmap)
                 Else
-                    Dim bmpHeight As Integer = CInt(bmpYp.Height * (kd / 5))
+                    Dim bmpHeight As Integer = CInt(bmpYp.Height * (kd / 10))
                     Dim bmpy1 As Integer = bmpYp.Height - bmpHeight
                     Dim dispBitMap As Bitmap = New Bitmap(bmpYp.Width, bmpHeight)
                     Dim gH As Graphics = Graphics.FromImage(dispBitMap)
@@ -877,6 +877,7 @@ Public Class FShow
                             tlCount += 1
                             If tlCount > tptlsj Then
                                 getNextBackImg = True
+                                r3 = New Rectangle(zh, zy, w0, h0)
                                 Try
                                     ar = (photoImg.Clone(r3, Drawing.Imaging.PixelFormat.DontCare))
                                 Catch e6 As Exception
@@ -1506,6 +1507,7 @@ Public Class FShow
                                 Dim TXDI As Int16 = 255 - (arrPartImg(i).y - h0 / 2) / (h0 / 2) * 255
                                 Dim myColor As Color = Color.FromArgb(TXDI, 255, 255, 255)
                                 Dim gradualImgColor() As Color = {myColor, Color.FromArgb(10, 200, 200, 200)}
+                                If arrPartImg(1).img IsNot arrPartImg(0).img Then arrPartImg(1).img.Dispose()
                                 arrPartImg(1).img = CType(DrawGradualImage(15, 15, gradualImgColor), Bitmap)
 
                                 myBuffer.Graphics.DrawImage(arrPartImg(1).img, arrPartImg(i).x, arrPartImg(i).y)
@@ -1740,7 +1742,7 @@ Public Class FShow
                             ElseIf LrcSTR.IndexOfAny(arrLover) >= 0 OrElse InStr(curMusic.name, "心") > 0 Then
                                 partName = "lover"
                                 GetHeartArr(blnPartStart, w0, h0)
-                            ElseIf LrcSTR.IndexOf(New String(arrStar)) >= 0 OrElse InStr(curMusic.name, "星") > 0 Then
+                            ElseIf LrcSTR.IndexOfAny(arrStar) >= 0 OrElse InStr(curMusic.name, "星") > 0 Then
                                 partName = "fire"
                                 GetFireArr(blnPartStart, w0, h0)
                             End If
@@ -1854,6 +1856,7 @@ Public Class FShow
                                     Case 0
                                         foreImg = My.Resources.月亮之上
                                         fX = 0 - foreImg.Width
+                                        fY = 1
                                     Case 1
                                         foreImg = My.Resources.金发天使
                                     Case 2

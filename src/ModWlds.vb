@@ -387,7 +387,7 @@ L0:
 
             shrWord = InStr(strCont, "对不起!请通过本站页面下载LRC歌词!")
 
-            If shrWord > 1 Then
+            If shrWord > 0 Then
 
                 Dim myWeb2 As New WebBrowser
 
@@ -435,11 +435,14 @@ L0:
 
         shrMark = InStr(strScript, "[0")
         If shrMark = 0 Then '即不含歌词
+            FPlay.Itself.Controls.Remove(sender)
+            RemoveHandler CType(sender, WebBrowser).DocumentCompleted, AddressOf Web2_DocumentCompleted
+            sender.Dispose()
             Exit Sub
         End If
 
-        ' Loading the blank page may raise DocumentCompleted again; that page has no "[0", so the
-        ' handler exits at the check above.
+        ' The browser is removed and disposed below with its handler detached, so the blank page
+        ' raises no further DocumentCompleted here.
         sender.Navigate("about:blank") '清除内容
 
         Dim i As Windows.Forms.Control
@@ -448,6 +451,8 @@ L0:
                 Dim MyWeb2 As WebBrowser = i
                 If MyWeb2.Name = "myWeb2" Then
                     FPlay.Itself.Controls.Remove(i)
+                    RemoveHandler MyWeb2.DocumentCompleted, AddressOf Web2_DocumentCompleted
+                    MyWeb2.Dispose()
                     Exit For
                 End If
                 MyWeb2 = Nothing
@@ -538,11 +543,6 @@ L0:
                 gcSq = Nothing
 
                 For i = 1 To FPlay.Itself.DataGridView2.ColumnCount - 1
-                    gcSz = FPlay.Itself.DataGridView2.Rows(j).Cells(i).Value
-                    If gcSz <> Nothing Then
-                        gcXq = gcXq & gcSz
-                    End If
-
                     If j + 1 <= myRowSum Then
                         strLine1 = FPlay.Itself.DataGridView2.Rows(j + 1).Cells(i).Value
                         If strLine1 = Nothing Then
@@ -551,6 +551,11 @@ L0:
                             Exit For
                         End If
                         gcSq = gcSq & strLine1
+                    End If
+
+                    gcSz = FPlay.Itself.DataGridView2.Rows(j).Cells(i).Value
+                    If gcSz <> Nothing Then
+                        gcXq = gcXq & gcSz
                     End If
 
                 Next i
@@ -1014,7 +1019,7 @@ L0:
 
         ElseIf Sub_Main.curMusic.name.IndexOfAny(arrCn5) >= 0 Then
 
-            shrMark = Int(4 * Rnd()) + 1
+            shrMark = Int(3 * Rnd()) + 1
 
             Select Case shrMark
                 Case 1
