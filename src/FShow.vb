@@ -1782,7 +1782,7 @@ Public Class FShow
                                 Dim I17 As Int16 = Int(Rnd() * 20 + 1)
                                 If I17 Mod 3 = 0 Then
                                     If arrGirlImg IsNot Nothing Then
-                                        I17 = Int(Rnd() * UBound(arrGirlImg))
+                                        I17 = Int(Rnd() * (UBound(arrGirlImg) + 1))
                                         foreImg = arrGirlImg(I17).img
                                         If foreImg IsNot Nothing Then
                                             fX = 0
@@ -1793,7 +1793,7 @@ Public Class FShow
                                     End If
                                 Else
                                     If arrForeGirlImg IsNot Nothing Then
-                                        I17 = Int(Rnd() * UBound(arrForeGirlImg))
+                                        I17 = Int(Rnd() * (UBound(arrForeGirlImg) + 1))
                                         foreImg = arrForeGirlImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         gifFram = arrForeGirlImg(I17).frame
@@ -1815,7 +1815,7 @@ Public Class FShow
                                 Dim I17 As Int16 = Int(Rnd() * 20 + 1)
                                 If I17 Mod 3 = 0 Then
                                     If arrManImg IsNot Nothing Then
-                                        I17 = Int(Rnd() * UBound(arrManImg))
+                                        I17 = Int(Rnd() * (UBound(arrManImg) + 1))
                                         foreImg = arrManImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         gcrw = "man"
@@ -1827,7 +1827,7 @@ Public Class FShow
                                     End If
                                 Else
                                     If arrForeManImg IsNot Nothing Then
-                                        I17 = Int(Rnd() * UBound(arrForeManImg))
+                                        I17 = Int(Rnd() * (UBound(arrForeManImg) + 1))
                                         foreImg = arrForeManImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         gifFram = arrForeManImg(I17).frame
@@ -1881,7 +1881,7 @@ Public Class FShow
                                 blnForeLock = True
                             Else
                                 If arrForeGirlImg IsNot Nothing Then
-                                    Dim I17 As Int16 = Int(Rnd() * UBound(arrForeGirlImg))
+                                    Dim I17 As Int16 = Int(Rnd() * (UBound(arrForeGirlImg) + 1))
                                     foreImg = arrForeGirlImg(I17).img
                                     If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                     gifFram = arrForeGirlImg(I17).frame
@@ -1902,7 +1902,7 @@ Public Class FShow
                                 ' the dropping figure.
                                 If Int(Rnd() * 20) Mod 3 = 0 Then
                                     If arrGirlImg IsNot Nothing Then
-                                        Dim I17 As Int16 = Int(Rnd() * UBound(arrGirlImg))
+                                        Dim I17 As Int16 = Int(Rnd() * (UBound(arrGirlImg) + 1))
                                         foreImg = arrGirlImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         fX = 0
@@ -1912,7 +1912,7 @@ Public Class FShow
                                     End If
                                 Else
                                     If arrForeGirlImg IsNot Nothing Then
-                                        Dim I17 As Int16 = Int(Rnd() * UBound(arrForeGirlImg))
+                                        Dim I17 As Int16 = Int(Rnd() * (UBound(arrForeGirlImg) + 1))
                                         foreImg = arrForeGirlImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         gifFram = arrForeGirlImg(I17).frame
@@ -1931,7 +1931,7 @@ Public Class FShow
                                 Dim I17 As Int16 = Int(Rnd() * 20 + 1)
                                 If I17 Mod 3 = 0 Then
                                     If arrManImg IsNot Nothing Then
-                                        I17 = Int(Rnd() * UBound(arrManImg))
+                                        I17 = Int(Rnd() * (UBound(arrManImg) + 1))
                                         foreImg = arrManImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         gcrw = "man"
@@ -1943,7 +1943,7 @@ Public Class FShow
                                     End If
                                 Else
                                     If arrForeManImg IsNot Nothing Then
-                                        I17 = Int(Rnd() * UBound(arrForeManImg))
+                                        I17 = Int(Rnd() * (UBound(arrForeManImg) + 1))
                                         foreImg = arrForeManImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         gifFram = arrForeManImg(I17).frame
@@ -1996,7 +1996,7 @@ Public Class FShow
                                 blnForeLock = True
                             Else
                                 If arrForeGirlImg IsNot Nothing Then
-                                    Dim I17 As Int16 = Int(Rnd() * UBound(arrForeGirlImg))
+                                    Dim I17 As Int16 = Int(Rnd() * (UBound(arrForeGirlImg) + 1))
                                     foreImg = arrForeGirlImg(I17).img
                                     If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                     gifFram = arrForeGirlImg(I17).frame
