@@ -2021,8 +2021,10 @@ Public Class FShow
                         ' The two lyric lines sit near the bottom. With Size 12 and Height 18 the
                         ' first starts at h0 − 48, and the second is 2 × Size = 24 px lower.
                         longHeight = CShort(h0 - 1.6 * (musicFont.Size + musicFont.Height))
-                        myBuffer.Graphics.DrawString(Part3, New Font(musicFont, FontStyle.Bold), SBrush, 0, longHeight)
-                        myBuffer.Graphics.DrawString(Part4, New Font(musicFont, FontStyle.Bold), SBrush, 0, longHeight + CInt(musicFont.Size * 2))
+                        Using boldFont As New Font(musicFont, FontStyle.Bold)
+                            myBuffer.Graphics.DrawString(Part3, boldFont, SBrush, 0, longHeight)
+                            myBuffer.Graphics.DrawString(Part4, boldFont, SBrush, 0, longHeight + CInt(musicFont.Size * 2))
+                        End Using
                         ' gcChangeIndex keeps the last index found, so the speed stays defined on
                         ' frames where the lookup returns −1.
                         gcIndex = FindTimePoint(musicDqjd, X, gcIndex)
