@@ -351,6 +351,8 @@ Module ModSub
                         isDown = True
                     End If
                 Catch mExcept
+                    If myWriteStream IsNot Nothing Then myWriteStream.Close()
+                    If myReadStream IsNot Nothing Then myReadStream.Close()
                     ErrShow("乐谱下载失败！")
                     isDown = False
                 End Try
