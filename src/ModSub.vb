@@ -558,6 +558,9 @@ Module ModSub
             ImgPictureBitmap.Dispose()
             img.Dispose()
             bm.Dispose()
+        Else
+            img.Dispose()
+            bm.Dispose()
         End If
 
         Return True
