@@ -1273,15 +1273,18 @@ Module ModSub
         totalLength = myResponse.ContentLength
         myReadStream = myResponse.GetResponseStream()
         myWriteStream = New System.IO.FileStream(Filename, System.IO.FileMode.Create)
-        DownLength = 0
-        ReDim readBuf(1024)
-        readLen = myReadStream.Read(readBuf, 0, readBuf.Length)
-        While (readLen > 0)
-            myWriteStream.Write(readBuf, 0, readLen)
+        Try
+            DownLength = 0
+            ReDim readBuf(1024)
             readLen = myReadStream.Read(readBuf, 0, readBuf.Length)
-        End While
-        myWriteStream.Close()
-        myReadStream.Close()
+            While (readLen > 0)
+                myWriteStream.Write(readBuf, 0, readLen)
+                readLen = myReadStream.Read(readBuf, 0, readBuf.Length)
+            End While
+        Finally
+            myWriteStream.Close()
+            myReadStream.Close()
+        End Try
     End Sub
 
     Friend Sub FileDownWjd()
