@@ -1605,14 +1605,14 @@ Module ModSub
     End Sub
 
     Friend Sub FileDown(ByVal URL As String, ByVal saveFile As String)
+        Dim myReadStream As System.IO.Stream = Nothing
+        Dim myWriteStream As System.IO.Stream = Nothing
         Try
             Dim myResponse As System.Net.HttpWebResponse
             Dim myrequest As System.Net.HttpWebRequest
             Dim totalLength As Long
             Dim readBuf() As [Byte]
             Dim readLen As Integer
-            Dim myReadStream As System.IO.Stream
-            Dim myWriteStream As System.IO.Stream
             Dim DownLength As Long
             Dim schedule As Single
 
@@ -1636,6 +1636,8 @@ Module ModSub
             myWriteStream.Close()
             myReadStream.Close()
         Catch exp2 As Exception
+            If myWriteStream IsNot Nothing Then myWriteStream.Close()
+            If myReadStream IsNot Nothing Then myReadStream.Close()
             Threading.Thread.Sleep(200)
         End Try
     End Sub
