@@ -1784,7 +1784,7 @@ Public Class FShow
                                 Dim I17 As Int16 = Int(Rnd() * 20 + 1)
                                 If I17 Mod 3 = 0 Then
                                     If arrGirlImg IsNot Nothing Then
-                                        I17 = Int(Rnd() * UBound(arrGirlImg))
+                                        I17 = Int(Rnd() * (UBound(arrGirlImg) + 1))
                                         foreImg = arrGirlImg(I17).img
                                         If foreImg IsNot Nothing Then
                                             fX = 0
@@ -1795,7 +1795,7 @@ Public Class FShow
                                     End If
                                 Else
                                     If arrForeGirlImg IsNot Nothing Then
-                                        I17 = Int(Rnd() * UBound(arrForeGirlImg))
+                                        I17 = Int(Rnd() * (UBound(arrForeGirlImg) + 1))
                                         foreImg = arrForeGirlImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         gifFram = arrForeGirlImg(I17).frame
@@ -1817,7 +1817,7 @@ Public Class FShow
                                 Dim I17 As Int16 = Int(Rnd() * 20 + 1)
                                 If I17 Mod 3 = 0 Then
                                     If arrManImg IsNot Nothing Then
-                                        I17 = Int(Rnd() * UBound(arrManImg))
+                                        I17 = Int(Rnd() * (UBound(arrManImg) + 1))
                                         foreImg = arrManImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         gcrw = "man"
@@ -1829,7 +1829,7 @@ Public Class FShow
                                     End If
                                 Else
                                     If arrForeManImg IsNot Nothing Then
-                                        I17 = Int(Rnd() * UBound(arrForeManImg))
+                                        I17 = Int(Rnd() * (UBound(arrForeManImg) + 1))
                                         foreImg = arrForeManImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         gifFram = arrForeManImg(I17).frame
@@ -1884,7 +1884,7 @@ Public Class FShow
                                 blnForeLock = True
                             Else
                                 If arrForeGirlImg IsNot Nothing Then
-                                    Dim I17 As Int16 = Int(Rnd() * UBound(arrForeGirlImg))
+                                    Dim I17 As Int16 = Int(Rnd() * (UBound(arrForeGirlImg) + 1))
                                     foreImg = arrForeGirlImg(I17).img
                                     If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                     gifFram = arrForeGirlImg(I17).frame
@@ -1905,7 +1905,7 @@ Public Class FShow
                                 ' the dropping figure.
                                 If Int(Rnd() * 20) Mod 3 = 0 Then
                                     If arrGirlImg IsNot Nothing Then
-                                        Dim I17 As Int16 = Int(Rnd() * UBound(arrGirlImg))
+                                        Dim I17 As Int16 = Int(Rnd() * (UBound(arrGirlImg) + 1))
                                         foreImg = arrGirlImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         fX = 0
@@ -1915,7 +1915,7 @@ Public Class FShow
                                     End If
                                 Else
                                     If arrForeGirlImg IsNot Nothing Then
-                                        Dim I17 As Int16 = Int(Rnd() * UBound(arrForeGirlImg))
+                                        Dim I17 As Int16 = Int(Rnd() * (UBound(arrForeGirlImg) + 1))
                                         foreImg = arrForeGirlImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         gifFram = arrForeGirlImg(I17).frame
@@ -1934,7 +1934,7 @@ Public Class FShow
                                 Dim I17 As Int16 = Int(Rnd() * 20 + 1)
                                 If I17 Mod 3 = 0 Then
                                     If arrManImg IsNot Nothing Then
-                                        I17 = Int(Rnd() * UBound(arrManImg))
+                                        I17 = Int(Rnd() * (UBound(arrManImg) + 1))
                                         foreImg = arrManImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         gcrw = "man"
@@ -1946,7 +1946,7 @@ Public Class FShow
                                     End If
                                 Else
                                     If arrForeManImg IsNot Nothing Then
-                                        I17 = Int(Rnd() * UBound(arrForeManImg))
+                                        I17 = Int(Rnd() * (UBound(arrForeManImg) + 1))
                                         foreImg = arrForeManImg(I17).img
                                         If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                         gifFram = arrForeManImg(I17).frame
@@ -1999,7 +1999,7 @@ Public Class FShow
                                 blnForeLock = True
                             Else
                                 If arrForeGirlImg IsNot Nothing Then
-                                    Dim I17 As Int16 = Int(Rnd() * UBound(arrForeGirlImg))
+                                    Dim I17 As Int16 = Int(Rnd() * (UBound(arrForeGirlImg) + 1))
                                     foreImg = arrForeGirlImg(I17).img
                                     If foreImg Is Nothing Then foreImg = My.Resources.卡通歌手
                                     gifFram = arrForeGirlImg(I17).frame
@@ -2024,8 +2024,10 @@ Public Class FShow
                         ' The two lyric lines sit near the bottom. With Size 12 and Height 18 the
                         ' first starts at h0 − 48, and the second is 2 × Size = 24 px lower.
                         longHeight = CShort(h0 - 1.6 * (musicFont.Size + musicFont.Height))
-                        myBuffer.Graphics.DrawString(Part3, New Font(musicFont, FontStyle.Bold), SBrush, 0, longHeight)
-                        myBuffer.Graphics.DrawString(Part4, New Font(musicFont, FontStyle.Bold), SBrush, 0, longHeight + CInt(musicFont.Size * 2))
+                        Using boldFont As New Font(musicFont, FontStyle.Bold)
+                            myBuffer.Graphics.DrawString(Part3, boldFont, SBrush, 0, longHeight)
+                            myBuffer.Graphics.DrawString(Part4, boldFont, SBrush, 0, longHeight + CInt(musicFont.Size * 2))
+                        End Using
                         ' gcChangeIndex keeps the last index found, so the speed stays defined on
                         ' frames where the lookup returns −1.
                         gcIndex = FindTimePoint(musicDqjd, X, gcIndex)

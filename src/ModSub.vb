@@ -351,6 +351,8 @@ Module ModSub
                         isDown = True
                     End If
                 Catch mExcept
+                    If myWriteStream IsNot Nothing Then myWriteStream.Close()
+                    If myReadStream IsNot Nothing Then myReadStream.Close()
                     ErrShow("乐谱下载失败！")
                     isDown = False
                 End Try
@@ -554,6 +556,9 @@ Module ModSub
             ImgEncoderParams.Param(0) = New EncoderParameter(System.Drawing.Imaging.Encoder.Quality, CType(70, Long))
             ImgPictureBitmap.Save(CompresPic, ImgCodecInfo, ImgEncoderParams)
             ImgPictureBitmap.Dispose()
+            img.Dispose()
+            bm.Dispose()
+        Else
             img.Dispose()
             bm.Dispose()
         End If
@@ -1268,15 +1273,18 @@ Module ModSub
         totalLength = myResponse.ContentLength
         myReadStream = myResponse.GetResponseStream()
         myWriteStream = New System.IO.FileStream(Filename, System.IO.FileMode.Create)
-        DownLength = 0
-        ReDim readBuf(1024)
-        readLen = myReadStream.Read(readBuf, 0, readBuf.Length)
-        While (readLen > 0)
-            myWriteStream.Write(readBuf, 0, readLen)
+        Try
+            DownLength = 0
+            ReDim readBuf(1024)
             readLen = myReadStream.Read(readBuf, 0, readBuf.Length)
-        End While
-        myWriteStream.Close()
-        myReadStream.Close()
+            While (readLen > 0)
+                myWriteStream.Write(readBuf, 0, readLen)
+                readLen = myReadStream.Read(readBuf, 0, readBuf.Length)
+            End While
+        Finally
+            myWriteStream.Close()
+            myReadStream.Close()
+        End Try
     End Sub
 
     Friend Sub FileDownWjd()
@@ -1598,14 +1606,14 @@ Module ModSub
     End Sub
 
     Friend Sub FileDown(ByVal URL As String, ByVal saveFile As String)
+        Dim myReadStream As System.IO.Stream = Nothing
+        Dim myWriteStream As System.IO.Stream = Nothing
         Try
             Dim myResponse As System.Net.HttpWebResponse
             Dim myrequest As System.Net.HttpWebRequest
             Dim totalLength As Long
             Dim readBuf() As [Byte]
             Dim readLen As Integer
-            Dim myReadStream As System.IO.Stream
-            Dim myWriteStream As System.IO.Stream
             Dim DownLength As Long
             Dim schedule As Single
 
@@ -1629,6 +1637,8 @@ Module ModSub
             myWriteStream.Close()
             myReadStream.Close()
         Catch exp2 As Exception
+            If myWriteStream IsNot Nothing Then myWriteStream.Close()
+            If myReadStream IsNot Nothing Then myReadStream.Close()
             Threading.Thread.Sleep(200)
         End Try
     End Sub
