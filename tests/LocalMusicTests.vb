@@ -170,6 +170,7 @@ Public Class LocalMusicTests
         Dim ia As Integer = Array.FindIndex(arrCurMusic, Function(s) s.EndsWith("a.zlp"))
         Click(f, 0, 1 + 2 * ia)
         RightClick(f)
+        f.DataGridView1.CurrentCell = f.DataGridView1.Rows(0).Cells(1 + 2 * ia)
         f.cmuScyy.PerformClick()
         Assert.Equal(File.ReadAllBytes(DirPath & "music\a.zlp"), File.ReadAllBytes(DirPath & "favorite\a.zlp"))
         f.DataGridView1.CurrentCell = f.DataGridView1.Rows(0).Cells(3 - 2 * ia) ' b chosen while a plays
