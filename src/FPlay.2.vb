@@ -287,7 +287,7 @@ Partial Public Class FPlay
 
         '动态设置三个列表的高度范围
         ListBox4.Height = Panel2.Height - ListL11.Height - ListL21.Height + 5
-        ListBox4.Top = ListL21.Top + ListL21.Height
+        ListBox4.Top = ListL31.Top
 
 
         ListBox4.Visible = True

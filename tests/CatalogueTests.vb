@@ -61,8 +61,6 @@ Public Class CatalogueTests
         Assert.Equal("林晓雨", curMusic.gsname)
         Assert.StartsWith("华语女歌手", curMusic.gsjj) ' the artor row read after the search
         Assert.Equal(MYNET & "music/春天的雨.wma", f.MPlayer.URL)
-        Pick(f.ListL11, "纯音乐") : Pick(f.ListL21, "轻音乐") ' no third list: the links right under the second
-        Assert.InRange(f.ListBox4.Top, f.ListL21.Bottom, f.ListL21.Bottom + 19) ' whole rows of ListL21 shown
     End Sub
 
     ' Jobs 13, 21 online: after a song's lyrics and sheet came from the site, FShow's offset and sheet

@@ -164,8 +164,8 @@ Public Class ShowTests
         Answer(DialogResult.OK, Sub(dlg) CType(dlg, FolderBrowserDialog).SelectedPath = d & "photos")
         f.mnuZpbj.PerformClick()
         Assert.True(f.mnuZpbj.Checked)
-        Directory.Delete(d & "work\song") ' a local song has no work folder
         PlaySong()
+        DeleteWorkDirectory() ' the start's clean of work\ meets the playing song
         Assert.True(WaitFor(Function() Shows(c), 60))
         Assert.True(FShow.Itself.BackgroundWorker2.IsBusy)
     End Sub
