@@ -77,9 +77,10 @@ Public Class PlayerTests
         Dim wall As String = CStr(Registry.CurrentUser.OpenSubKey("Control Panel\Desktop").GetValue("Wallpaper"))
         If File.Exists(wall) Then File.Delete(wall)
         f.mnuBjZm.Enabled = False ' as a song start leaves it
-        WriteWav(DirPath & "work\song\song.wav", 5)
+        WriteWav(DirPath & "work\song\song.wav", 59.6)
         PlayStates(DirPath & "work\song\song.wav", WMPPlayState.wmppsPlaying)
         Assert.True(f.mnuBjZm.Enabled)
+        Assert.Contains("歌曲长度: 00:59", FShow.Itself.Text) ' the song start's title too
         f.MPlayer.Ctlcontrols.stop()
         WaitFor(Function() playState = WMPPlayState.wmppsStopped)
         Using b As New Bitmap(40, 30), g As Graphics = Graphics.FromImage(b)
