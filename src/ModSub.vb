@@ -556,12 +556,9 @@ Module ModSub
             ImgEncoderParams.Param(0) = New EncoderParameter(System.Drawing.Imaging.Encoder.Quality, CType(70, Long))
             ImgPictureBitmap.Save(CompresPic, ImgCodecInfo, ImgEncoderParams)
             ImgPictureBitmap.Dispose()
-            img.Dispose()
-            bm.Dispose()
-        Else
-            img.Dispose()
-            bm.Dispose()
         End If
+        img.Dispose()
+        bm.Dispose()
 
         Return True
     End Function
