@@ -275,7 +275,7 @@ Module ModSub
 
     Friend Sub GetYpFile()
         Dim ypFile As String = Nothing
-        Dim hrentName As String = Nothing
+        Dim localFile As String = Nothing
 
         Select Case FPlay.ypcd
             Case "本地G"
@@ -284,10 +284,10 @@ Module ModSub
                 ypFile = DirPath & "work\" & curMusic.name & "\" & curMusic.name & ".jpg"
             Case "网络G"
                 ypFile = MYNET & "yp/" & curMusic.name & ".gif"
-                hrentName = DirPath & "work\" & curMusic.name & "\" & curMusic.name & ".gif"
+                localFile = DirPath & "work\" & curMusic.name & "\" & curMusic.name & ".gif"
             Case "网络J"
                 ypFile = MYNET & "yp/" & curMusic.name & ".jpg"
-                hrentName = DirPath & "work\" & curMusic.name & "\" & curMusic.name & ".jpg"
+                localFile = DirPath & "work\" & curMusic.name & "\" & curMusic.name & ".jpg"
 
         End Select
 
@@ -320,7 +320,7 @@ Module ModSub
             Dim myFile As System.IO.FileInfo
 
 
-            If System.IO.File.Exists(hrentName) = False Then
+            If System.IO.File.Exists(localFile) = False Then
                 Try
                     myrequest = System.Net.HttpWebRequest.Create(ypFile)
                     myrequest.Timeout = 10000
@@ -334,7 +334,7 @@ Module ModSub
                         FPlay.Itself.ProgressBar1.Visible = True
                         FPlay.Itself.ProgressBar1.Maximum = totalLength
                         myReadStream = myResponse.GetResponseStream()
-                        myWriteStream = New System.IO.FileStream(hrentName, System.IO.FileMode.Create)
+                        myWriteStream = New System.IO.FileStream(localFile, System.IO.FileMode.Create)
                         DownLength = 0
                         ReDim readBuf(1024)
                         readLen = myReadStream.Read(readBuf, 0, readBuf.Length)
@@ -362,13 +362,13 @@ Module ModSub
                 End If
             End If
             '=========================================
-            If System.IO.File.Exists(hrentName) Then
-                myFile = New System.IO.FileInfo(hrentName)
+            If System.IO.File.Exists(localFile) Then
+                myFile = New System.IO.FileInfo(localFile)
                 If myFile.Length > 10000 Then
                     FShow.Itself.Panel1.Visible = True
 
                     Dim ImgBack As Bitmap
-                    ImgBack = GetImgForArray(hrentName)
+                    ImgBack = GetImgForArray(localFile)
                     ImgBack = DrawTransImage2(ImgBack, FShow.Itself.nuDown1.Value)
                     ypImg = ImgBack.Clone
                     ImgBack.Dispose()
@@ -382,7 +382,7 @@ Module ModSub
                     FShow.Itself.nuDown2.Enabled = False
 
                     Try
-                        System.IO.File.Delete(hrentName)
+                        System.IO.File.Delete(localFile)
                     Catch mExcept
                     End Try
 
