@@ -1102,12 +1102,12 @@ Module ModSub
     End Sub
 
     Friend Sub SetMusicFont()
-        Dim gsname As String, fontCd As Int16
+        Dim firstLetter As String, fontCd As Int16
 
-        gsname = UCase(Mid(curMusic.name, 1, 1))
+        firstLetter = UCase(Mid(curMusic.name, 1, 1))
         fontCd = CInt(12 * (FShow.Itself.Width / 450)) - 2
         If fontCd < 12 Then fontCd = 12
-        If InStr("ABCDEFGHIJKLMNOPQRSTUVWXYZ", gsname) > 0 Then
+        If InStr("ABCDEFGHIJKLMNOPQRSTUVWXYZ", firstLetter) > 0 Then
             musicFont = New Font("Times New Roman", fontCd - 3, FontStyle.Bold)
         Else
             musicFont = New Font("宋体", fontCd)
