@@ -396,7 +396,7 @@ Module ModSub
 
     Friend Sub SeekAnotherArtorMusic()
         Dim MusicWebAddress As String
-        Dim Isture As Boolean
+        Dim isTrue As Boolean
         Dim Encword As String
         Dim deepfine As Int32
         Dim sHtmlCode As String, myAddress As String, mySql As String
@@ -430,9 +430,9 @@ Module ModSub
             .ProgressBar1.Value = 20
             sHtmlCode = ReadWebCode(MusicWebAddress)
             .ProgressBar1.Value = 50
-            Isture = GetMusicLink(sHtmlCode)
+            isTrue = GetMusicLink(sHtmlCode)
             .ProgressBar1.Value = 70
-            If Isture = True Then
+            If isTrue = True Then
                 blnPlayStart = False
                 .ListT1.Visible = False
                 .ListT1.Items.Clear()
