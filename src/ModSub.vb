@@ -596,8 +596,8 @@ Module ModSub
 
                 ReDim dingFile(dingDir.Count)
                 For fileJs = 0 To dingDir.Count - 1
-                    dingFile1 = dingDir(fileJs).ToString & "p"
-                    isTrue = ImgCompression(dingDir(fileJs).ToString, dingFile1)
+                    dingFile1 = dingDir(fileJs) & "p"
+                    isTrue = ImgCompression(dingDir(fileJs), dingFile1)
                     If isTrue AndAlso System.IO.File.Exists(dingFile1) Then
                         Try
                             System.IO.File.Delete(dingDir(fileJs))
@@ -659,8 +659,8 @@ Module ModSub
 
                 ReDim dingFile(dingDir.Count)
                 For fileJs = 0 To dingDir.Count - 1
-                    dingFile1 = dingDir(fileJs).ToString & "p"
-                    isTrue = ImgCompression(dingDir(fileJs).ToString, dingFile1)
+                    dingFile1 = dingDir(fileJs) & "p"
+                    isTrue = ImgCompression(dingDir(fileJs), dingFile1)
                     If .ProgressBar1.Value < 95 Then .ProgressBar1.Value += 5
                     If System.IO.File.Exists(dingFile1) Then
                         Try
