@@ -4,7 +4,7 @@ Imports System.IO
 Imports System.Xml
 Imports System.Threading
 Imports System.Text
-Imports System.text.RegularExpressions
+Imports System.Text.RegularExpressions
 Imports System.Timers
 
 Imports System.Data
