@@ -320,10 +320,10 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
             If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
             Exit Sub
         Else
-            Dim a1 As String = GetHaxCode(FileName)
-            MsgBox("文件 " & FileName & "的哈希代码值为：" & a1, MsgBoxStyle.Information, "友情提示")
+            Dim hash As String = GetHaxCode(FileName)
+            MsgBox("文件 " & FileName & "的哈希代码值为：" & hash, MsgBoxStyle.Information, "友情提示")
             ' The hash is also put on the clipboard for pasting.
-            My.Computer.Clipboard.SetText(a1)
+            My.Computer.Clipboard.SetText(hash)
         End If
         If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
 
@@ -548,11 +548,11 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
         Dim filename = openFileDialog.SafeFileName
         ' This keeps the folder with its trailing backslash: "C:\p\a.png" gives "C:\p\".
         Dim pathfile As String = Microsoft.VisualBasic.Mid(filespec, 1, InStrRev(filespec, "\"))
-        Dim Imageddd As System.Drawing.Imaging.ImageCodecInfo
-        Dim Image As System.Drawing.Imaging.ImageCodecInfo
+        Dim codec As System.Drawing.Imaging.ImageCodecInfo
+        Dim jpegCodec As System.Drawing.Imaging.ImageCodecInfo
         Dim ImageArr() As System.Drawing.Imaging.ImageCodecInfo
         ImageArr = System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()
-        Image = Nothing
+        jpegCodec = Nothing
 
         Dim bt As Bitmap = New Bitmap(filespec)
         Dim params As System.Drawing.Imaging.EncoderParameters
@@ -560,9 +560,9 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
 
         ' The JPEG encoder is picked by MIME type, so the output is JPEG data whatever the source
         ' format.
-        For Each Imageddd In ImageArr
-            If Imageddd.MimeType = "image/jpeg" Then
-                Image = Imageddd
+        For Each codec In ImageArr
+            If codec.MimeType = "image/jpeg" Then
+                jpegCodec = codec
                 Exit For
             End If
         Next
@@ -573,7 +573,7 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
                                                                65L)
         ' The result is written beside the source: "C:\p\a.png" gives "C:\p\压缩后a.jpg".
         Dim str As String = pathfile & "压缩后" & IO.Path.ChangeExtension(filename, ".jpg")
-        bt.Save(str, Image, params)
+        bt.Save(str, jpegCodec, params)
         bt.Dispose()
         MsgBox("ok")
     End Sub
