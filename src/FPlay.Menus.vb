@@ -447,8 +447,8 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
         imgs(0) = img : downSltUrl(0) = u
 
         For j As Integer = 1 To files.Count
-            If File.Exists(files(j - 1).ToString) Then
-                img = ModImgSet.MakeThumbnail(files(j - 1).ToString, 100, 80)
+            If File.Exists(files(j - 1)) Then
+                img = ModImgSet.MakeThumbnail(files(j - 1), 100, 80)
             Else
                 img = New Bitmap(100, 80)
                 Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(img)
@@ -456,7 +456,7 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
                 g.Dispose()
             End If
 
-            imgs(j) = img : downSltUrl(j) = files(j - 1).ToString
+            imgs(j) = img : downSltUrl(j) = files(j - 1)
         Next
        
         ' imgs and downSltUrl are passed as parallel arrays indexed alike.
