@@ -223,9 +223,9 @@ Partial Public Class FPlay
         ' check.
         If mnuSczq.Checked Then FShow.Itself.TopMost = False
 
-        Dim intCurIndex As MsgBoxResult = MsgBox("是否保存编辑过的歌词？", MsgBoxStyle.YesNo, "提示")
+        Dim answer As MsgBoxResult = MsgBox("是否保存编辑过的歌词？", MsgBoxStyle.YesNo, "提示")
 
-        If intCurIndex = MsgBoxResult.Yes Then
+        If answer = MsgBoxResult.Yes Then
             Dim strLrc As String = DirPath & "work\" & curMusic.name & "\" & curMusic.name & ".lrc"
             SavePjGc(strLrc)
             ' The lyrics are reloaded so that arrLrcHx and arrlrcGc match the saved file.
