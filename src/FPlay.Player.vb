@@ -69,7 +69,7 @@ Partial Public Class FPlay
             Dim zuozhe As String
             ' Minutes are taken Mod 60, so hours are dropped. Example: 245.6 s gives "04:05"; 3725
             ' s gives "02:05"; 59.6 s gives "00:59".
-            Dim ysc As String = Format(Int(curMusic.yysc) \ 60 Mod 60, "00") & ":" & Format(Int(curMusic.yysc Mod 60), "00").ToString
+            Dim ysc As String = Format(Int(curMusic.yysc) \ 60 Mod 60, "00") & ":" & Format(Int(curMusic.yysc Mod 60), "00")
             strSong = MPlayer.currentMedia.getItemInfo("Title")
             ' A Title equal to the song name is blanked so the name is not shown twice.
             If strSong = curMusic.name Then strSong = ""
