@@ -371,7 +371,7 @@ Partial Public Class FPlay
                     x1 = InStr(strhtml, "href=")
                     surl = Mid(strhtml, 1, x1 - 2)
                     surl = Trim(Replace(surl, """", ""))
-                    strhtml = Mid(strhtml, x1 + SPI_SETDESKWALLPAPER)
+                    strhtml = Mid(strhtml, x1 + 20)
 
                     sg(j) = txtStr & "-" & surl
                 Next
