@@ -115,7 +115,6 @@ Module Sub_Main
 
     <STAThread()>
     Public Sub main()
-        Dim instCou As Integer = System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName).Length
         If System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName).Length > 1 Then
             MessageBox.Show("不允许重复启动！", "禁止运行", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End
@@ -229,6 +228,6 @@ Module Sub_Main
         Dim thrDelDir As New Thread(AddressOf DeleteWorkDirectory)   '修改共悉数据集目录
         thrDelDir.Start()
 
-        Application.Run(CType(FShow.Itself, Form))
+        Application.Run(FShow.Itself)
     End Sub
 End Module
