@@ -28,20 +28,18 @@ End Sub
 
     Public Function GetZlpFile(ByRef exeDir As String) As String
         Dim sBuf() As String
-        Dim s As String
         Dim i As Integer
-        Dim str As String = Nothing
+        Dim zlp As String = Nothing
 
         sBuf = Environment.GetCommandLineArgs
 
         If sBuf.Length > 0 Then
             For i = 0 To UBound(sBuf)
                 If LCase(Microsoft.VisualBasic.Right(sBuf(i), 4)) = ".zlp" Then
-                    s = sBuf(i)
                     ' Dir returns only the file name, or an empty string if the file is missing; a
                     ' later .zlp argument overwrites an earlier one, and Nothing is returned when
                     ' none is given.
-                    str = Dir(s, vbNormal)
+                    zlp = Dir(sBuf(i), vbNormal)
                 ElseIf LCase(Microsoft.VisualBasic.Right(sBuf(i), 4)) = ".exe" Then
                     ' Keeps the trailing backslash, e.g. "C:\App\Player.exe" gives "C:\App\".
                     exeDir = Mid(sBuf(i), 1, sBuf(i).LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
@@ -49,6 +47,6 @@ End Sub
             Next i
         End If
         sBuf = Nothing
-        Return str
+        Return zlp
     End Function
 End Module
