@@ -4,7 +4,7 @@ Imports System.IO
 Imports System.Xml
 Imports System.Threading
 Imports System.Text
-Imports System.text.RegularExpressions
+Imports System.Text.RegularExpressions
 Imports System.Timers
 
 Imports System.Data
@@ -320,10 +320,10 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
             If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
             Exit Sub
         Else
-            Dim a1 As String = GetHaxCode(FileName)
-            MsgBox("文件 " & FileName & "的哈希代码值为：" & a1, MsgBoxStyle.Information, "友情提示")
+            Dim hash As String = GetHaxCode(FileName)
+            MsgBox("文件 " & FileName & "的哈希代码值为：" & hash, MsgBoxStyle.Information, "友情提示")
             ' The hash is also put on the clipboard for pasting.
-            My.Computer.Clipboard.SetText(a1)
+            My.Computer.Clipboard.SetText(hash)
         End If
         If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
 
@@ -447,8 +447,8 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
         imgs(0) = img : downSltUrl(0) = u
 
         For j As Integer = 1 To files.Count
-            If File.Exists(files(j - 1).ToString) Then
-                img = ModImgSet.MakeThumbnail(files(j - 1).ToString, 100, 80)
+            If File.Exists(files(j - 1)) Then
+                img = ModImgSet.MakeThumbnail(files(j - 1), 100, 80)
             Else
                 img = New Bitmap(100, 80)
                 Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(img)
@@ -456,7 +456,7 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
                 g.Dispose()
             End If
 
-            imgs(j) = img : downSltUrl(j) = files(j - 1).ToString
+            imgs(j) = img : downSltUrl(j) = files(j - 1)
         Next
        
         ' imgs and downSltUrl are passed as parallel arrays indexed alike.
@@ -548,11 +548,11 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
         Dim filename = openFileDialog.SafeFileName
         ' This keeps the folder with its trailing backslash: "C:\p\a.png" gives "C:\p\".
         Dim pathfile As String = Microsoft.VisualBasic.Mid(filespec, 1, InStrRev(filespec, "\"))
-        Dim Imageddd As System.Drawing.Imaging.ImageCodecInfo
-        Dim Image As System.Drawing.Imaging.ImageCodecInfo
+        Dim codec As System.Drawing.Imaging.ImageCodecInfo
+        Dim jpegCodec As System.Drawing.Imaging.ImageCodecInfo
         Dim ImageArr() As System.Drawing.Imaging.ImageCodecInfo
         ImageArr = System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()
-        Image = Nothing
+        jpegCodec = Nothing
 
         Dim bt As Bitmap = New Bitmap(filespec)
         Dim params As System.Drawing.Imaging.EncoderParameters
@@ -560,9 +560,9 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
 
         ' The JPEG encoder is picked by MIME type, so the output is JPEG data whatever the source
         ' format.
-        For Each Imageddd In ImageArr
-            If Imageddd.MimeType = "image/jpeg" Then
-                Image = Imageddd
+        For Each codec In ImageArr
+            If codec.MimeType = "image/jpeg" Then
+                jpegCodec = codec
                 Exit For
             End If
         Next
@@ -573,7 +573,7 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
                                                                65L)
         ' The result is written beside the source: "C:\p\a.png" gives "C:\p\压缩后a.jpg".
         Dim str As String = pathfile & "压缩后" & IO.Path.ChangeExtension(filename, ".jpg")
-        bt.Save(str, Image, params)
+        bt.Save(str, jpegCodec, params)
         bt.Dispose()
         MsgBox("ok")
     End Sub
