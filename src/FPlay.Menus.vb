@@ -320,7 +320,7 @@ lb1:    If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
             If FPlay.Itself.mnuSczq.Checked Then FShow.Itself.TopMost = True
             Exit Sub
         Else
-            Dim hash As String = GetHaxCode(FileName)
+            Dim hash As String = GetFileHashCode(FileName)
             MsgBox("文件 " & FileName & "的哈希代码值为：" & hash, MsgBoxStyle.Information, "友情提示")
             ' The hash is also put on the clipboard for pasting.
             My.Computer.Clipboard.SetText(hash)

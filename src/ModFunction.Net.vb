@@ -137,7 +137,7 @@ Partial Module ModFunction
         Catch ex As Exception
         End Try
         Try
-            If Not File.Exists(rarFile) OrElse (hash <> Nothing AndAlso GetHaxCode(rarFile) <> hash) Then
+            If Not File.Exists(rarFile) OrElse (hash <> Nothing AndAlso GetFileHashCode(rarFile) <> hash) Then
                 DownFile(MYNET & "musi.rar", rarFile)
             End If
         Catch ex As Exception

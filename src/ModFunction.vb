@@ -58,7 +58,7 @@ Partial Module ModFunction
     End Function
 
     ' 1-based position (as InStr) of the k-th occurrence of t in s; 0 when there are fewer.
-    Friend Function SonIndexMonth(ByVal s As String, ByVal t As String, ByVal k As Integer) As Integer
+    Friend Function SonIndexNth(ByVal s As String, ByVal t As String, ByVal k As Integer) As Integer
         Dim p As Integer = 0
         For i As Integer = 1 To k
             p = InStr(p + 1, s, t)
@@ -122,7 +122,7 @@ Partial Module ModFunction
     End Function
 
     ' MD5 of the file as hex text.
-    Friend Function GetHaxCode(ByVal f As String) As String
+    Friend Function GetFileHashCode(ByVal f As String) As String
         Using m As MD5 = MD5.Create(), s As Stream = File.OpenRead(f)
             Return BitConverter.ToString(m.ComputeHash(s)).Replace("-", "")
         End Using

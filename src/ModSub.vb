@@ -622,10 +622,10 @@ Module ModSub
             End If
         Else
 
-            zlplgcode = GetHaxCode(mMp3File)
+            zlplgcode = GetFileHashCode(mMp3File)
             lrcFile = DirPath & "work\" & curMusic.name & "\" & curMusic.name & ".lrc"
             lrchxc = Nothing
-            If System.IO.File.Exists(lrcFile) Then lrchxc = GetHaxCode(lrcFile)
+            If System.IO.File.Exists(lrcFile) Then lrchxc = GetFileHashCode(lrcFile)
 
             If lrchxc <> curMusic.gchxc OrElse zlplgcode <> curMusic.yyhxc Then
                 Try

@@ -99,9 +99,9 @@ Module ModWlds
                 Try
                     For k = 1 To shrTj '对于每种时间
 
-                        iStart = SonIndexMonth(strTemp, "[", k)
+                        iStart = SonIndexNth(strTemp, "[", k)
 
-                        iEnd = SonIndexMonth(strTemp, "]", k)
+                        iEnd = SonIndexNth(strTemp, "]", k)
 
                         If iEnd > iStart Then
                             strTime = Mid(strTemp, iStart + 1, iEnd - iStart - 1)

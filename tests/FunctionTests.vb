@@ -101,9 +101,9 @@ Public Class FunctionTests
     Public Sub LrcTags_CountAndPositions()
         Dim s As String = "[00:01.00][00:05.00]你好"
         Assert.Equal(2, CountSonString(s, "["))
-        Assert.Equal(11, SonIndexMonth(s, "[", 2))
-        Assert.Equal("00:05.00", Mid(s, SonIndexMonth(s, "[", 2) + 1, SonIndexMonth(s, "]", 2) - SonIndexMonth(s, "[", 2) - 1))
-        Assert.Equal(0, SonIndexMonth(s, "[", 3))
+        Assert.Equal(11, SonIndexNth(s, "[", 2))
+        Assert.Equal("00:05.00", Mid(s, SonIndexNth(s, "[", 2) + 1, SonIndexNth(s, "]", 2) - SonIndexNth(s, "[", 2) - 1))
+        Assert.Equal(0, SonIndexNth(s, "[", 3))
         Assert.Equal(6.0F, GetSum("213"))
     End Sub
 End Class

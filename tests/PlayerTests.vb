@@ -2,7 +2,7 @@ Imports System.Diagnostics
 Imports Microsoft.Win32
 Imports WMPLib
 
-' The media player as FPlay wires it (FPlay.5 MPlayer_PlayStateChange), the wallpaper job and the
+' The media player as FPlay wires it (FPlay.Player MPlayer_PlayStateChange), the wallpaper job and the
 ' Windows DLL entries (dllmap in App.config).
 Public Class PlayerTests
     ' A silent 8 kHz 8-bit mono WAV of the given length.

@@ -8,7 +8,7 @@
 '   <歌词搜索 of up.txt><word>&pn=n                         "歌手：<singer> … LRC歌词来自：<url>.lrc</a>"
 '   <图片搜索 of up.txt><word>&pn=n                         links to tp/*.jpg
 ' At start AutoMv/musi.txt (the catalogue, in the text form of musi.mdb) becomes AutoMv/musi.rar
-' through the program's own ClsZip.ZipDir and JmjmFile(…, "in"), and the program's GetHaxCode of
+' through the program's own ClsZip.ZipDir and JmjmFile(…, "in"), and the program's GetFileHashCode of
 ' it goes into AutoMv/up.txt (数据库校验), so site and program never drift apart.
 Imports System.Text.RegularExpressions
 Imports System.Threading
@@ -54,7 +54,7 @@ Module Program
         File.Delete(zip)
         Directory.Delete(tmp, True)
         Dim up As String = Path.Combine(am, "up.txt"), text As String = File.ReadAllText(up, Encoding.UTF8)
-        Dim newText As String = Regex.Replace(text, "(?m)^数据库校验=[^\r\n]*", "数据库校验=" & AutoMV.ModFunction.GetHaxCode(rar))
+        Dim newText As String = Regex.Replace(text, "(?m)^数据库校验=[^\r\n]*", "数据库校验=" & AutoMV.ModFunction.GetFileHashCode(rar))
         If newText <> text Then File.WriteAllText(up, newText, New UTF8Encoding(False))
         ' song name -> singers, for the lyric search results (rows "name-singers<TAB>intro<TAB>type")
         For Each s As String In File.ReadAllLines(Path.Combine(am, "musi.txt"), Encoding.UTF8)
