@@ -329,10 +329,10 @@ Public Class FShow
         Dim heart() As Char = {"h", "h", "f", "h", "s", "d", "l"}
         Dim fire() As Char = {"s", "f", "l"}
 
-        Dim arr0() As String = {"I", "man", "he", "He", "boy", "power", "mountain", "wrong", "heart", "why"}
-        Dim arr1() As String = {"girl", "woman", "she", "beautiful", "wife", "love", "lover", "flowers", "baby", "sister"}
-        Dim arrM() As String = {"dream", "moon", "sky", "angel", "clouds", "look", "see"}
-        Dim arr4() As String = {"bird", "swallows", "spring", "disappear", "go", "lose"}
+        Dim man() As String = {"I", "man", "he", "He", "boy", "power", "mountain", "wrong", "heart", "why"}
+        Dim girl() As String = {"girl", "woman", "she", "beautiful", "wife", "love", "lover", "flowers", "baby", "sister"}
+        Dim moon() As String = {"dream", "moon", "sky", "angel", "clouds", "look", "see"}
+        Dim bird() As String = {"bird", "swallows", "spring", "disappear", "go", "lose"}
 
         Dim X(), V() As Single
         Dim sbzc As Int16
@@ -1900,7 +1900,7 @@ Public Class FShow
                                 End If
                             End If
                         Else
-                            If MoreStringCheck(LrcSTR, arr1) Then
+                            If MoreStringCheck(LrcSTR, girl) Then
                                 ' Here Int(Rnd × 20) is 0..19, so seven values, about 35%, pick
                                 ' the dropping figure.
                                 If Int(Rnd() * 20) Mod 3 = 0 Then
@@ -1930,7 +1930,7 @@ Public Class FShow
                                         blnForeLock = True
                                     End If
                                 End If
-                            ElseIf MoreStringCheck(LrcSTR, arr0) Then
+                            ElseIf MoreStringCheck(LrcSTR, man) Then
                                 Dim I17 As Int16 = Int(Rnd() * 20 + 1)
                                 If I17 Mod 3 = 0 Then
                                     If arrManImg IsNot Nothing Then
@@ -1962,7 +1962,7 @@ Public Class FShow
                                         blnForeLock = True
                                     End If
                                 End If
-                            ElseIf MoreStringCheck(LrcSTR, arrM) Then
+                            ElseIf MoreStringCheck(LrcSTR, moon) Then
                                 Dim I17 As Int16 = Int(Rnd() * 40)
                                 I17 = I17 Mod 6
                                 fX = w0
@@ -1988,7 +1988,7 @@ Public Class FShow
                                 gcrw = "moon"
                                 foreFrame = 0
                                 blnForeLock = True
-                            ElseIf MoreStringCheck(LrcSTR, arr4) Then
+                            ElseIf MoreStringCheck(LrcSTR, bird) Then
                                 foreImg = My.Resources.三燕盘旋
                                 Dim frameDim As New FrameDimension(foreImg.FrameDimensionsList(0))
                                 gifFram = foreImg.GetFrameCount(frameDim)
