@@ -318,7 +318,7 @@ Public Class FShow
         Dim arrStar() As Char = {"星", "火", "光"}
 
         Dim arrMan() As Char = {"我", "人", "他", "自", "男", "力", "山", "错", "心"}
-        Dim arrGril() As Char = {"女", "她", "姑", "你", "美", "爱", "思", "花", "情", "妹"}
+        Dim arrGirl() As Char = {"女", "她", "姑", "你", "美", "爱", "思", "花", "情", "妹"}
         Dim arrMoon() As Char = {"梦", "月", "天", "想", "云", "双", "看", "望", "盼"}
         Dim arrBird() As Char = {"鸟", "燕", "春", "消", "走", "失"}
 
@@ -1276,8 +1276,8 @@ Public Class FShow
                         myBuffer.Graphics.DrawImageUnscaled(photoImg, 0, 0)
                         If zh <= 360 Then
 
-                            Dim pieBursh As New SolidBrush(Color.FromArgb(200, 0, 0, 0))
-                            myBuffer.Graphics.FillPie(pieBursh, -w0 / 2, 0, 2 * w0, 2 * h0, zh, 360 - 2 * zy)
+                            Dim pieBrush As New SolidBrush(Color.FromArgb(200, 0, 0, 0))
+                            myBuffer.Graphics.FillPie(pieBrush, -w0 / 2, 0, 2 * w0, 2 * h0, zh, 360 - 2 * zy)
                         Else
                             tlCount += 1
                             If tlCount > tptlsj Then
@@ -1777,7 +1777,7 @@ Public Class FShow
                         foreImg = Nothing
                         Randomize()
                         If musicFont.Name = "宋体" Then
-                            If LrcSTR.IndexOfAny(arrGril) >= 0 Then
+                            If LrcSTR.IndexOfAny(arrGirl) >= 0 Then
                                 ' Int(Rnd × 20 + 1) is 1..20, and six of those are multiples of 3.
                                 ' About 30% of matches drop a figure in from above; the rest walk
                                 ' across.
