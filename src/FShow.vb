@@ -573,7 +573,7 @@ Public Class FShow
                                 H = xq1.Height
                                 r3 = New Rectangle(W / 2 - w0 / 3, H / 2 - h0 / 3, Int(w0 / 3), Int(h0 / 3))
                                 Try
-                                    ar = CType((xq1.Clone(r3, Drawing.Imaging.PixelFormat.DontCare)), Bitmap)
+                                    ar = xq1.Clone(r3, Drawing.Imaging.PixelFormat.DontCare)
                                 Catch e1 As Exception
                                     ar = xq1
                                 End Try
