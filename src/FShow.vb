@@ -318,7 +318,7 @@ Public Class FShow
         Dim arrStar() As Char = {"星", "火", "光"}
 
         Dim arrMan() As Char = {"我", "人", "他", "自", "男", "力", "山", "错", "心"}
-        Dim arrGril() As Char = {"女", "她", "姑", "你", "美", "爱", "思", "花", "情", "妹"}
+        Dim arrGirl() As Char = {"女", "她", "姑", "你", "美", "爱", "思", "花", "情", "妹"}
         Dim arrMoon() As Char = {"梦", "月", "天", "想", "云", "双", "看", "望", "盼"}
         Dim arrBird() As Char = {"鸟", "燕", "春", "消", "走", "失"}
 
@@ -329,10 +329,10 @@ Public Class FShow
         Dim heart() As Char = {"h", "h", "f", "h", "s", "d", "l"}
         Dim fire() As Char = {"s", "f", "l"}
 
-        Dim arr0() As String = {"I", "man", "he", "He", "boy", "power", "mountain", "wrong", "heart", "why"}
-        Dim arr1() As String = {"girl", "woman", "she", "beautiful", "wife", "love", "lover", "flowers", "baby", "sister"}
-        Dim arrM() As String = {"dream", "moon", "sky", "angel", "clouds", "look", "see"}
-        Dim arr4() As String = {"bird", "swallows", "spring", "disappear", "go", "lose"}
+        Dim man() As String = {"I", "man", "he", "He", "boy", "power", "mountain", "wrong", "heart", "why"}
+        Dim girl() As String = {"girl", "woman", "she", "beautiful", "wife", "love", "lover", "flowers", "baby", "sister"}
+        Dim moon() As String = {"dream", "moon", "sky", "angel", "clouds", "look", "see"}
+        Dim bird() As String = {"bird", "swallows", "spring", "disappear", "go", "lose"}
 
         Dim X(), V() As Single
         Dim sbzc As Int16
@@ -573,7 +573,7 @@ Public Class FShow
                                 H = xq1.Height
                                 r3 = New Rectangle(W / 2 - w0 / 3, H / 2 - h0 / 3, Int(w0 / 3), Int(h0 / 3))
                                 Try
-                                    ar = CType((xq1.Clone(r3, Drawing.Imaging.PixelFormat.DontCare)), Bitmap)
+                                    ar = xq1.Clone(r3, Drawing.Imaging.PixelFormat.DontCare)
                                 Catch e1 As Exception
                                     ar = xq1
                                 End Try
@@ -1276,8 +1276,8 @@ Public Class FShow
                         myBuffer.Graphics.DrawImageUnscaled(photoImg, 0, 0)
                         If zh <= 360 Then
 
-                            Dim pieBursh As New SolidBrush(Color.FromArgb(200, 0, 0, 0))
-                            myBuffer.Graphics.FillPie(pieBursh, -w0 / 2, 0, 2 * w0, 2 * h0, zh, 360 - 2 * zy)
+                            Dim pieBrush As New SolidBrush(Color.FromArgb(200, 0, 0, 0))
+                            myBuffer.Graphics.FillPie(pieBrush, -w0 / 2, 0, 2 * w0, 2 * h0, zh, 360 - 2 * zy)
                         Else
                             tlCount += 1
                             If tlCount > tptlsj Then
@@ -1777,7 +1777,7 @@ Public Class FShow
                         foreImg = Nothing
                         Randomize()
                         If musicFont.Name = "宋体" Then
-                            If LrcSTR.IndexOfAny(arrGril) >= 0 Then
+                            If LrcSTR.IndexOfAny(arrGirl) >= 0 Then
                                 ' Int(Rnd × 20 + 1) is 1..20, and six of those are multiples of 3.
                                 ' About 30% of matches drop a figure in from above; the rest walk
                                 ' across.
@@ -1900,7 +1900,7 @@ Public Class FShow
                                 End If
                             End If
                         Else
-                            If MoreStringCheck(LrcSTR, arr1) Then
+                            If MoreStringCheck(LrcSTR, girl) Then
                                 ' Here Int(Rnd × 20) is 0..19, so seven values, about 35%, pick
                                 ' the dropping figure.
                                 If Int(Rnd() * 20) Mod 3 = 0 Then
@@ -1930,7 +1930,7 @@ Public Class FShow
                                         blnForeLock = True
                                     End If
                                 End If
-                            ElseIf MoreStringCheck(LrcSTR, arr0) Then
+                            ElseIf MoreStringCheck(LrcSTR, man) Then
                                 Dim I17 As Int16 = Int(Rnd() * 20 + 1)
                                 If I17 Mod 3 = 0 Then
                                     If arrManImg IsNot Nothing Then
@@ -1962,7 +1962,7 @@ Public Class FShow
                                         blnForeLock = True
                                     End If
                                 End If
-                            ElseIf MoreStringCheck(LrcSTR, arrM) Then
+                            ElseIf MoreStringCheck(LrcSTR, moon) Then
                                 Dim I17 As Int16 = Int(Rnd() * 40)
                                 I17 = I17 Mod 6
                                 fX = w0
@@ -1988,7 +1988,7 @@ Public Class FShow
                                 gcrw = "moon"
                                 foreFrame = 0
                                 blnForeLock = True
-                            ElseIf MoreStringCheck(LrcSTR, arr4) Then
+                            ElseIf MoreStringCheck(LrcSTR, bird) Then
                                 foreImg = My.Resources.三燕盘旋
                                 Dim frameDim As New FrameDimension(foreImg.FrameDimensionsList(0))
                                 gifFram = foreImg.GetFrameCount(frameDim)
