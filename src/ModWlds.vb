@@ -225,12 +225,10 @@ L0:
             foundOK = NetTextReadToArray(strUrl, arrGc)
             If foundOK Then
                 gcFile = Sub_Main.DirPath & "work\" & Sub_Main.curMusic.name & "\" & Sub_Main.curMusic.name & ".lrc"
-                Dim strAdsc As String
                 Dim writer As New StreamWriter(gcFile, False, System.Text.Encoding.Default)
                 Dim n As Integer
                 For n = 0 To UBound(arrGc, 1)
-                    strAdsc = arrGc(n)
-                    writer.WriteLine(strAdsc)
+                    writer.WriteLine(arrGc(n))
                 Next n
                 writer.Close()
                 writer = Nothing
@@ -565,8 +563,7 @@ L0:
                 strLine2 = Replace(strLine2, "[", "")
                 strLine2 = Replace(strLine2, "]", "")
 
-                Dim strTemp As String = "[" & strLine2 & "]" & "{" & gcSq & "}" & gcXq
-                writer.WriteLine(strTemp)
+                writer.WriteLine("[" & strLine2 & "]" & "{" & gcSq & "}" & gcXq)
 
             Next j
 
@@ -581,8 +578,7 @@ L0:
                 End If
 
                 If Left(strLine1, 1) = "<" AndAlso InStr(strLine1, ">") > 2 Then strLine1 = "{" & Replace(Mid(strLine1, 2), ">", "}", 1, 1) ' beats kept by GetLrc as <beats>
-                Dim strTemp As String = "[" & strLine2 & "]" & strLine1
-                writer.WriteLine(strTemp)
+                writer.WriteLine("[" & strLine2 & "]" & strLine1)
             Next j
         End If
 
