@@ -259,7 +259,7 @@ L0:
         Dim strHref As String
         Dim strSearchUrl As String
 
-        Dim g1 As Integer
+        Dim pageCount As Integer
         Dim i As Integer
 
         strReturn = ""
@@ -273,7 +273,7 @@ L0:
 
         For i = 0 To 100 Step Sub_Main.BaiduGcStep
 
-            g1 = g1 + 1
+            pageCount = pageCount + 1
 
             strSearchUrl = Sub_Main.BaiduGcID & strWord & "&pn=" & i.ToString
 
@@ -348,9 +348,9 @@ L0:
                 End If
             Loop '对于其中一个网页的查找循环，没有找到或找到都会退出
 
-            ' g1 counts result pages, so at most four pages are read whatever the value of
+            ' pageCount counts result pages, so at most four pages are read whatever the value of
             ' BaiduGcStep.
-            If g1 > 3 Then
+            If pageCount > 3 Then
                 Exit For
             End If
         Next ' For i = o To n
