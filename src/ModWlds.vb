@@ -443,12 +443,12 @@ L0:
         ' raises no further DocumentCompleted here.
         sender.Navigate("about:blank") '清除内容
 
-        Dim i As Windows.Forms.Control
-        For Each i In FPlay.Itself.Controls
-            If TypeOf i Is WebBrowser Then '这应该是我自己加的WebBrowser
-                Dim MyWeb2 As WebBrowser = i
+        Dim ctl As Windows.Forms.Control
+        For Each ctl In FPlay.Itself.Controls
+            If TypeOf ctl Is WebBrowser Then '这应该是我自己加的WebBrowser
+                Dim MyWeb2 As WebBrowser = ctl
                 If MyWeb2.Name = "myWeb2" Then
-                    FPlay.Itself.Controls.Remove(i)
+                    FPlay.Itself.Controls.Remove(ctl)
                     RemoveHandler MyWeb2.DocumentCompleted, AddressOf Web2_DocumentCompleted
                     MyWeb2.Dispose()
                     Exit For
