@@ -225,12 +225,10 @@ L0:
             foundOK = NetTextReadToArray(strUrl, arrGc)
             If foundOK Then
                 gcFile = Sub_Main.DirPath & "work\" & Sub_Main.curMusic.name & "\" & Sub_Main.curMusic.name & ".lrc"
-                Dim strAdsc As String
                 Dim writer As New StreamWriter(gcFile, False, System.Text.Encoding.Default)
                 Dim n As Integer
                 For n = 0 To UBound(arrGc, 1)
-                    strAdsc = arrGc(n)
-                    writer.WriteLine(strAdsc)
+                    writer.WriteLine(arrGc(n))
                 Next n
                 writer.Close()
                 writer = Nothing
@@ -261,7 +259,7 @@ L0:
         Dim strHref As String
         Dim strSearchUrl As String
 
-        Dim g1 As Integer
+        Dim pageCount As Integer
         Dim i As Integer
 
         strReturn = ""
@@ -275,7 +273,7 @@ L0:
 
         For i = 0 To 100 Step Sub_Main.BaiduGcStep
 
-            g1 = g1 + 1
+            pageCount = pageCount + 1
 
             strSearchUrl = Sub_Main.BaiduGcID & strWord & "&pn=" & i.ToString
 
@@ -350,9 +348,9 @@ L0:
                 End If
             Loop '对于其中一个网页的查找循环，没有找到或找到都会退出
 
-            ' g1 counts result pages, so at most four pages are read whatever the value of
+            ' pageCount counts result pages, so at most four pages are read whatever the value of
             ' BaiduGcStep.
-            If g1 > 3 Then
+            If pageCount > 3 Then
                 Exit For
             End If
         Next ' For i = o To n
@@ -445,12 +443,12 @@ L0:
         ' raises no further DocumentCompleted here.
         sender.Navigate("about:blank") '清除内容
 
-        Dim i As Windows.Forms.Control
-        For Each i In FPlay.Itself.Controls
-            If TypeOf i Is WebBrowser Then '这应该是我自己加的WebBrowser
-                Dim MyWeb2 As WebBrowser = i
+        Dim ctl As Windows.Forms.Control
+        For Each ctl In FPlay.Itself.Controls
+            If TypeOf ctl Is WebBrowser Then '这应该是我自己加的WebBrowser
+                Dim MyWeb2 As WebBrowser = ctl
                 If MyWeb2.Name = "myWeb2" Then
-                    FPlay.Itself.Controls.Remove(i)
+                    FPlay.Itself.Controls.Remove(ctl)
                     RemoveHandler MyWeb2.DocumentCompleted, AddressOf Web2_DocumentCompleted
                     MyWeb2.Dispose()
                     Exit For
@@ -565,8 +563,7 @@ L0:
                 strLine2 = Replace(strLine2, "[", "")
                 strLine2 = Replace(strLine2, "]", "")
 
-                Dim strTemp As String = "[" & strLine2 & "]" & "{" & gcSq & "}" & gcXq
-                writer.WriteLine(strTemp)
+                writer.WriteLine("[" & strLine2 & "]" & "{" & gcSq & "}" & gcXq)
 
             Next j
 
@@ -581,8 +578,7 @@ L0:
                 End If
 
                 If Left(strLine1, 1) = "<" AndAlso InStr(strLine1, ">") > 2 Then strLine1 = "{" & Replace(Mid(strLine1, 2), ">", "}", 1, 1) ' beats kept by GetLrc as <beats>
-                Dim strTemp As String = "[" & strLine2 & "]" & strLine1
-                writer.WriteLine(strTemp)
+                writer.WriteLine("[" & strLine2 & "]" & strLine1)
             Next j
         End If
 
