@@ -1,6 +1,6 @@
 Imports WMPLib
 
-' The online catalogue (jobs 8-12, 25) on FPlay started online against the stand-in site.
+' The online catalogue on FPlay started online against the stand-in site.
 Public Class CatalogueTests
     Implements IDisposable
 
@@ -41,7 +41,7 @@ Public Class CatalogueTests
         Return f.Controls("labMsg")?.Text
     End Function
 
-    ' Job 8: category rows, a click plays from the site, the singers, a singer searched again.
+    ' Category rows, a click plays from the site, the singers, a singer searched again.
     <Fact>
     Public Sub Catalogue_ClickPlaysFromSite_SingerPickSeeksAgain()
         Dim f As FPlay = Online()
@@ -63,7 +63,7 @@ Public Class CatalogueTests
         Assert.Equal(MYNET & "music/春天的雨.wma", f.MPlayer.URL)
     End Sub
 
-    ' Jobs 13, 21 online: after a song's lyrics and sheet came from the site, FShow's offset and sheet
+    ' After a song's lyrics and sheet came from the site, FShow's offset and sheet
     ' controls are the UI thread's and work.
     <Fact>
     Public Sub SiteLyricsAndSheet_OffsetAndSheetControlsWork()
@@ -82,7 +82,7 @@ Public Class CatalogueTests
         Assert.False(blnShowYp)
     End Sub
 
-    ' Job 9: 歌手 → region lists its singers; a singer lists the songs naming them.
+    ' 歌手 → region lists its singers; a singer lists the songs naming them.
     <Fact>
     Public Sub Singers_RegionListsSingers_SingerListsSongs()
         Dim f As FPlay = Online()
@@ -94,7 +94,7 @@ Public Class CatalogueTests
         Assert.Equal("月光小路", f.DataGridView1.Rows(0).Cells(1).Value)
     End Sub
 
-    ' Job 10: a full name typed in the first row, the button row searches and plays it.
+    ' A full name typed in the first row, the button row searches and plays it.
     <Fact>
     Public Sub MusicSearch_TypedNameFoundAndPlayed()
         Dim f As FPlay = Online()
@@ -108,7 +108,7 @@ Public Class CatalogueTests
         Assert.True(WaitFor(Function() f.MPlayer.URL = MYNET & "music/月光小路.wma"))
     End Sub
 
-    ' Job 11: A–Z on a list of over 40 songs and on a region's singers.
+    ' A–Z on a list of over 40 songs and on a region's singers.
     <Fact>
     Public Sub PinyinFilter_LongListAndSingers()
         Dim f As FPlay = Online()
@@ -126,7 +126,7 @@ Public Class CatalogueTests
         Assert.Equal({"陈远航"}, Items(f.ListL31))
     End Sub
 
-    ' Job 12 (online): while a song plays, it and the next ticked song are fetched into work\;
+    ' While a song plays, it and the next ticked song are fetched into work\;
     ' at the end the next one plays from there.
     <Fact>
     Public Sub PlayingOn_FetchesSongAndNextAhead()
@@ -138,7 +138,7 @@ Public Class CatalogueTests
         Assert.True(WaitFor(Function() f.MPlayer.URL = DirPath & "work\月光小路.wma", 20))
     End Sub
 
-    ' Jobs 12, 6 online: a site song played to its end is archived with the pictures the search found as
+    ' A site song played to its end is archived with the pictures the search found as
     ' music\<name>.zlp, which 已听音乐 then lists and plays.
     <Fact>
     Public Sub SiteSongPlayedToItsEnd_ArchivedThenListedInPlayedMusic()
@@ -157,7 +157,7 @@ Public Class CatalogueTests
         Assert.True(WaitFor(Function() f.MPlayer.URL = w & "\樱花之歌.wma" AndAlso playState = WMPPlayState.wmppsPlaying))
     End Sub
 
-    ' Job 25: 重启音乐画面, 百度, 中止 / 搜索.
+    ' 重启音乐画面, 百度, 中止 / 搜索.
     <Fact>
     Public Sub Commands_RestartPictures_Baidu_CancelOrSiteSearch()
         Dim f As FPlay = Online()

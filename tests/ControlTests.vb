@@ -194,7 +194,7 @@ Public Class ControlTests
         Assert.Equal("new line", arrlrcGc(0))
     End Sub
 
-    ' Job 27 up to Process.Start: a separator opens nothing, a link goes to Process.Start, which finds no
+    ' Up to Process.Start: a separator opens nothing, a link goes to Process.Start, which finds no
     ' shell to open it under Mono unless xdg-open can.
     <Fact>
     Public Sub ListBox4_LinkReachesProcessStart_SeparatorDoesNothing()

@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports ICSharpCode.SharpZipLib.Zip
 
-' 本地音乐 (jobs 3-7), playing on (12), 声道 (23), archive commands (26), closing FShow (28), offline.
+' 本地音乐, playing on, 声道, archive commands, closing FShow, offline.
 Public Class LocalMusicTests
     Implements IDisposable
     Private Shared ReadOnly Wma As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/site/AutoMv/music/春天的雨.wma")
@@ -96,7 +96,7 @@ Public Class LocalMusicTests
         Return WaitFor(Function() playState = WMPLib.WMPPlayState.wmppsPlaying)
     End Function
 
-    ' Job 3: `AutoMV.exe song.zlp` in the program folder (GetZlpFile gives the bare name).
+    ' `AutoMV.exe song.zlp` in the program folder (GetZlpFile gives the bare name).
     <Fact>
     Public Sub ZlpOnCommandLine_UnzippedIntoWorkAndPlayed()
         Dim d As String = NewProgramDir(), cwd As String = Directory.GetCurrentDirectory()
@@ -161,7 +161,7 @@ Public Class LocalMusicTests
         Assert.True(Playing())
     End Sub
 
-    ' Job 7: 收藏当前音乐 from 已听音乐, then 从收藏中移出 in 音乐收藏.
+    ' 收藏当前音乐 from 已听音乐, then 从收藏中移出 in 音乐收藏.
     <Fact>
     Public Sub Favourites_AddFromPlayedMusic_ThenRemove()
         Dim f As FPlay = Open()
@@ -185,7 +185,7 @@ Public Class LocalMusicTests
         Assert.Null(f.DataGridView1.Rows(0).Cells(1).Value)
     End Sub
 
-    ' Job 12: 音乐全不选/全选; near the end the work folder is zipped to music\ (online only) and the next ticked song plays.
+    ' 音乐全不选/全选; near the end the work folder is zipped to music\ (online only) and the next ticked song plays.
     <Fact>
     Public Sub NearTheEnd_WorkFolderZipped_NextTickedSongPlays()
         Dim f As FPlay = ChooseFiles()
@@ -220,7 +220,7 @@ Public Class LocalMusicTests
         Assert.Equal(0, f.MPlayer.settings.balance)
     End Sub
 
-    ' Job 26: 重制音乐压缩包 with 10 pictures, then 删除当前音乐 and 删除全部已听音乐, each confirmed.
+    ' 重制音乐压缩包 with 10 pictures, then 删除当前音乐 and 删除全部已听音乐, each confirmed.
     <Fact>
     Public Sub ArchiveCommands_RemakeDeleteCurrentDeleteAll()
         Dim f As FPlay = Open(), zlp As String = DirPath & "music\s.zlp"
@@ -245,7 +245,7 @@ Public Class LocalMusicTests
         Assert.Equal({"keep.txt", "musicList.txt"}, Directory.GetFiles(DirPath & "music").Select(AddressOf Path.GetFileName).OrderBy(Function(s) s))
     End Sub
 
-    ' Job 28 (退出系统 is End, which would end the test host: not run).
+    ' Closing FShow (退出系统 is End, which would end the test host: not run).
     <Fact>
     Public Sub ClosingFShow_OnlyHidesIt_MultimediaModeOff()
         Dim f As FPlay = Open(), w As FShow = FShow.Itself

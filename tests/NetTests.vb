@@ -121,7 +121,7 @@ Public Class NetTests
         End Try
     End Sub
 
-    ' Job 21, the site's part: a sheet only the site holds is found and fetched into the song's folder.
+    ' The sheet music, the site's part: a sheet only the site holds is found and fetched into the song's folder.
     <Fact>
     Public Sub YpCheck_SiteSheetFetchedIntoWork()
         Dim d As String = NewProgramDir()

@@ -67,7 +67,7 @@ Public Class PlayerTests
         Assert.Equal(0.0, FPlay.Itself.MPlayer.currentMedia.duration)
     End Sub
 
-    ' Job 20: once a song plays, the current picture is written over the desktop wallpaper file named in the registry.
+    ' Once a song plays, the current picture is written over the desktop wallpaper file named in the registry.
     <Fact>
     Public Sub Wallpaper_IsWrittenOverTheDesktopFile()
         NewProgramDir()

@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports WMPLib.WMPPlayState
 
-' Jobs 13, 15-19, 21, 22: lyrics, pictures, sheet music and settings on FShow while a local song plays.
+' Lyrics, pictures, sheet music and settings on FShow while a local song plays.
 Public Class ShowTests
     Implements IDisposable
     Const Lrc As String = "[00:00.00]DO" & vbCrLf & "[00:01.50]REMI" & vbCrLf & "[00:03.00]FA" & vbCrLf & "[00:20.00]SOL" & vbCrLf & "[00:40.00]LA" & vbCrLf
@@ -126,7 +126,7 @@ Public Class ShowTests
         Assert.Equal(saved, File.ReadAllText(d & "work\song\song.lrc"))
     End Sub
 
-    ' Job 17: a Chinese lyric word picks the particles, under 宋体, the lyric font of a Chinese song name.
+    ' A Chinese lyric word picks the particles, under 宋体, the lyric font of a Chinese song name.
     <Fact>
     Public Sub Particles_PickedByAChineseLyricWord()
         Dim d As String = NewSong(), part As FieldInfo = GetType(FShow).GetField("partName", NP)
