@@ -94,14 +94,14 @@ Partial Public Class FPlay
                     ShowImgSleep = 1000
                     For Each var As Control In FShow.Itself.Controls
                         If TypeOf (var) Is AxShockwaveFlashObjects.AxShockwaveFlash Then
-                            Dim ggFlash As AxShockwaveFlashObjects.AxShockwaveFlash = CType(var, AxShockwaveFlashObjects.AxShockwaveFlash)
+                            Dim flash As AxShockwaveFlashObjects.AxShockwaveFlash = CType(var, AxShockwaveFlashObjects.AxShockwaveFlash)
                             ' The loop exits right after Remove, because the Controls collection
                             ' cannot be changed while For Each is still walking it.
-                            If ggFlash.Name = "myFS" Then
+                            If flash.Name = "myFS" Then
                                 FShow.Itself.Controls.Remove(var)
                                 Exit For
                             End If
-                            ggFlash = Nothing
+                            flash = Nothing
                         End If
                     Next
                     ' Without multimedia mode the display window is hidden and images are shown
@@ -203,12 +203,12 @@ Partial Public Class FPlay
                 ReDim arrAllMusic(0)
                 ' Mid is 1-based and LastIndexOf is 0-based, so +2 starts right after the last
                 ' backslash: "...\work\song" gives "song".
-                Dim arrfile As String = Mid(targetDir, targetDir.LastIndexOf("\") + 2)
+                Dim baseName As String = Mid(targetDir, targetDir.LastIndexOf("\") + 2)
                 ' The archive must hold a file named like itself, tried as .mp3 and then .wma; if
                 ' neither exists nothing is loaded.
-                Dim curFile As String = targetDir & "\" & arrfile & ".mp3"
+                Dim curFile As String = targetDir & "\" & baseName & ".mp3"
                 If Not File.Exists(curFile) Then
-                    curFile = targetDir & "\" & arrfile & ".wma"
+                    curFile = targetDir & "\" & baseName & ".wma"
                 End If
                 If File.Exists(curFile) Then
                     arrAllMusic(0) = curFile
@@ -453,11 +453,11 @@ Partial Public Class FPlay
         Dim formatStyle As New StringFormat
         formatStyle.Alignment = StringAlignment.Center
         e.DrawBackground()
-        Dim myBrushes As Color
+        Dim defaultColor As Color
         ' DrawItem can arrive with Index -1 when there is no item to draw, and indexing texts with
         ' it would fail.
         If e.Index >= 0 Then
-            Using itemFont As New Font("宋体", 9), itemBrush As New SolidBrush(If(colors(e.Index) Is Nothing, myBrushes, CType(colors(e.Index), Color)))
+            Using itemFont As New Font("宋体", 9), itemBrush As New SolidBrush(If(colors(e.Index) Is Nothing, defaultColor, CType(colors(e.Index), Color)))
                 e.Graphics.DrawString(texts(e.Index), itemFont, itemBrush, rectBound)
             End Using
         End If
