@@ -87,7 +87,7 @@ Partial Public Class FPlay
             SeekEnd(True)
             Exit Sub
         End If
-        Dim intEnpty As Short = 0
+        Dim intEmpty As Short = 0
         Dim strT1 As String
         Dim x As Integer, d As Int16
 
@@ -100,11 +100,11 @@ Partial Public Class FPlay
             If strT1 <> "" Then
                 ' Blank lines are counted but keep their original text in str4.
                 str4(x) = strT1
-            Else : intEnpty = intEnpty + 1
+            Else : intEmpty = intEmpty + 1
             End If
         Next
         ' More than 2 blank lines means the page is not a list, and nothing is changed.
-        If intEnpty > 2 Then Exit Sub
+        If intEmpty > 2 Then Exit Sub
 
         ' This assumes ListL21 has a selection; index -1 throws here.
         Dim a4value As String = ListL21.Items(ListL21.SelectedIndex)
@@ -382,21 +382,21 @@ Partial Public Class FPlay
         If TypeOf DataGridView2.Columns(e.ColumnIndex) Is DataGridViewImageColumn Then
             Dim g As Graphics = DataGridView2.CreateGraphics()
             Dim VerticalOffset As Integer = DataGridView2.VerticalScrollingOffset
-            Dim Height As Integer = DataGridView2.CurrentCell.Size.Height
-            Dim Width As Integer = DataGridView2.CurrentCell.Size.Width
+            Dim cellHeight As Integer = DataGridView2.CurrentCell.Size.Height
+            Dim cellWidth As Integer = DataGridView2.CurrentCell.Size.Width
             ' The cell rectangle assumes every cell has the current cell's size. For example,
             ' column 2 with cells 100 wide gives x = 201. Rows move up by the scroll offset.
-            Dim x As Integer = e.ColumnIndex * Width + 1
-            Dim y As Integer = 3 + e.RowIndex * Height - VerticalOffset
+            Dim x As Integer = e.ColumnIndex * cellWidth + 1
+            Dim y As Integer = 3 + e.RowIndex * cellHeight - VerticalOffset
             Dim Path1 As String = DataGridView2.CurrentCell.ToolTipText
             If File.Exists(Path1) Then
                 Dim bmp As Bitmap = GetImgForArray(Path1)
                 FShow.Itself.BackgroundImage = bmp
-                g.DrawRectangle(New Pen(Brushes.Red, 3), New Rectangle(x, y, Width - 1, Height - 1))
+                g.DrawRectangle(New Pen(Brushes.Red, 3), New Rectangle(x, y, cellWidth - 1, cellHeight - 1))
             Else
                 FShow.Itself.BackgroundImage = Nothing
                 FShow.Itself.BackColor = Color.White
-                g.DrawRectangle(New Pen(Brushes.Red, 3), New Rectangle(x, y, Width - 1, Height - 1))
+                g.DrawRectangle(New Pen(Brushes.Red, 3), New Rectangle(x, y, cellWidth - 1, cellHeight - 1))
             End If
             g.Dispose()
             FImg.tolTh.Enabled = False
