@@ -351,7 +351,7 @@ Partial Public Class FPlay
             ' checkbox path, so a later untick finds it.
             If DataGridView1.Rows(intRows).Cells(intCols - 1).Value = False Then
                 DataGridView1.Rows(intRows).Cells(intCols - 1).Value = True
-                selMusicList.Add(New Point(intRows, intCols), CInt(intxh))
+                selMusicList.Add(New Point(intRows, intCols), intxh)
             End If
 
             If netLinkPing Then mnuBdSeek.Enabled = True
@@ -402,8 +402,7 @@ Partial Public Class FPlay
             FImg.tolTh.Enabled = False
         ElseIf e.ColumnIndex < 1 AndAlso playState = wmppsPlaying AndAlso DataGridView2.ColumnCount <= 3 Then
             Try
-                Dim strCur As String = MPlayer.Ctlcontrols.currentPositionString
-                DataGridView2.CurrentCell.Value = strCur
+                DataGridView2.CurrentCell.Value = MPlayer.Ctlcontrols.currentPositionString
                 DataGridView2.CurrentCell.Style.BackColor = Color.OrangeRed
                 DataGridView2.CurrentCell = Nothing
                 DataGridView2.FirstDisplayedScrollingRowIndex = e.RowIndex
