@@ -363,10 +363,10 @@ Partial Public Class FPlay
             If a1value = "歌手" Then
                 ' This assumes ListL31 has a selection.
                 curMusic.gsname = ListL31.Items(ListL31.SelectedIndex)
-                Dim sqlstr As String = DirPath & "data\musi.mdb"
+                Dim curMDBFile As String = DirPath & "data\musi.mdb"
                 ' Single quotes are doubled to keep the artist name inside the SQL literal.
-                Dim mysqlSll As String = "select MArtor,MInfor from artor where (MArtor='" & Replace(curMusic.gsname, "'", "''") & "')"
-                GetSeekData(sqlstr, "artor", mysqlSll)
+                Dim sqlstr As String = "select MArtor,MInfor from artor where (MArtor='" & Replace(curMusic.gsname, "'", "''") & "')"
+                GetSeekData(curMDBFile, "artor", sqlstr)
             Else
                 GetGsLb(str_value) '显示简介及歌手
             End If
