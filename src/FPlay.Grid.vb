@@ -87,7 +87,7 @@ Partial Public Class FPlay
             SeekEnd(True)
             Exit Sub
         End If
-        Dim intEnpty As Short = 0
+        Dim intEmpty As Short = 0
         Dim strT1 As String
         Dim x As Integer, d As Int16
 
@@ -100,11 +100,11 @@ Partial Public Class FPlay
             If strT1 <> "" Then
                 ' Blank lines are counted but keep their original text in str4.
                 str4(x) = strT1
-            Else : intEnpty = intEnpty + 1
+            Else : intEmpty = intEmpty + 1
             End If
         Next
         ' More than 2 blank lines means the page is not a list, and nothing is changed.
-        If intEnpty > 2 Then Exit Sub
+        If intEmpty > 2 Then Exit Sub
 
         ' This assumes ListL21 has a selection; index -1 throws here.
         Dim a4value As String = ListL21.Items(ListL21.SelectedIndex)
@@ -351,7 +351,7 @@ Partial Public Class FPlay
             ' checkbox path, so a later untick finds it.
             If DataGridView1.Rows(intRows).Cells(intCols - 1).Value = False Then
                 DataGridView1.Rows(intRows).Cells(intCols - 1).Value = True
-                selMusicList.Add(New Point(intRows, intCols), CInt(intxh))
+                selMusicList.Add(New Point(intRows, intCols), intxh)
             End If
 
             If netLinkPing Then mnuBdSeek.Enabled = True
@@ -363,10 +363,10 @@ Partial Public Class FPlay
             If a1value = "歌手" Then
                 ' This assumes ListL31 has a selection.
                 curMusic.gsname = ListL31.Items(ListL31.SelectedIndex)
-                Dim sqlstr As String = DirPath & "data\musi.mdb"
+                Dim curMDBFile As String = DirPath & "data\musi.mdb"
                 ' Single quotes are doubled to keep the artist name inside the SQL literal.
-                Dim mysqlSll As String = "select MArtor,MInfor from artor where (MArtor='" & Replace(curMusic.gsname, "'", "''") & "')"
-                GetSeekData(sqlstr, "artor", mysqlSll)
+                Dim sqlstr As String = "select MArtor,MInfor from artor where (MArtor='" & Replace(curMusic.gsname, "'", "''") & "')"
+                GetSeekData(curMDBFile, "artor", sqlstr)
             Else
                 GetGsLb(str_value) '显示简介及歌手
             End If
@@ -382,28 +382,27 @@ Partial Public Class FPlay
         If TypeOf DataGridView2.Columns(e.ColumnIndex) Is DataGridViewImageColumn Then
             Dim g As Graphics = DataGridView2.CreateGraphics()
             Dim VerticalOffset As Integer = DataGridView2.VerticalScrollingOffset
-            Dim Height As Integer = DataGridView2.CurrentCell.Size.Height
-            Dim Width As Integer = DataGridView2.CurrentCell.Size.Width
+            Dim cellHeight As Integer = DataGridView2.CurrentCell.Size.Height
+            Dim cellWidth As Integer = DataGridView2.CurrentCell.Size.Width
             ' The cell rectangle assumes every cell has the current cell's size. For example,
             ' column 2 with cells 100 wide gives x = 201. Rows move up by the scroll offset.
-            Dim x As Integer = e.ColumnIndex * Width + 1
-            Dim y As Integer = 3 + e.RowIndex * Height - VerticalOffset
+            Dim x As Integer = e.ColumnIndex * cellWidth + 1
+            Dim y As Integer = 3 + e.RowIndex * cellHeight - VerticalOffset
             Dim Path1 As String = DataGridView2.CurrentCell.ToolTipText
             If File.Exists(Path1) Then
                 Dim bmp As Bitmap = GetImgForArray(Path1)
                 FShow.Itself.BackgroundImage = bmp
-                g.DrawRectangle(New Pen(Brushes.Red, 3), New Rectangle(x, y, Width - 1, Height - 1))
+                g.DrawRectangle(New Pen(Brushes.Red, 3), New Rectangle(x, y, cellWidth - 1, cellHeight - 1))
             Else
                 FShow.Itself.BackgroundImage = Nothing
                 FShow.Itself.BackColor = Color.White
-                g.DrawRectangle(New Pen(Brushes.Red, 3), New Rectangle(x, y, Width - 1, Height - 1))
+                g.DrawRectangle(New Pen(Brushes.Red, 3), New Rectangle(x, y, cellWidth - 1, cellHeight - 1))
             End If
             g.Dispose()
             FImg.tolTh.Enabled = False
         ElseIf e.ColumnIndex < 1 AndAlso playState = wmppsPlaying AndAlso DataGridView2.ColumnCount <= 3 Then
             Try
-                Dim strCur As String = MPlayer.Ctlcontrols.currentPositionString
-                DataGridView2.CurrentCell.Value = strCur
+                DataGridView2.CurrentCell.Value = MPlayer.Ctlcontrols.currentPositionString
                 DataGridView2.CurrentCell.Style.BackColor = Color.OrangeRed
                 DataGridView2.CurrentCell = Nothing
                 DataGridView2.FirstDisplayedScrollingRowIndex = e.RowIndex
