@@ -170,7 +170,7 @@ Partial Public Class FPlay
     ''' <summary>
     ''' Draws ListBox4 entries in black and highlights the "-------" separator entry in red.
     ''' </summary>
-    Private Sub LListBox4_DrawItem(sender As System.Object, e As System.Windows.Forms.DrawItemEventArgs) Handles ListBox4.DrawItem
+    Private Sub ListBox4_DrawItem(sender As System.Object, e As System.Windows.Forms.DrawItemEventArgs) Handles ListBox4.DrawItem
 
         Dim lngCount As Int16
         Dim lngCurrent As Integer
